@@ -1,6 +1,6 @@
 Imports System.Threading
 
-Module RealtimeData
+Public Module RealtimeData
 #Region " Declarations "
     Public Const TRENDSERVER_PORT As Integer = 9105
     Public Const SCANRATE_ANALOGUE As Single = 0.5 'seconds

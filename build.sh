@@ -1,0 +1,15 @@
+#!/bin/bash
+# Builds the library, the programs and the tests, then runs every test under Mono and Xvfb.
+set -o pipefail
+cd "$(dirname "$0")"
+dotnet build tests/Tests.vbproj -nologo -v q || exit 1
+RUNNER=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+cd tests/bin/Debug
+MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono "$RUNNER" Tests.dll -noappdomain -parallel none "$@" 2>&1 | tee /tmp/xunit.out
+STATUS=$?
+SUMMARY=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" /tmp/xunit.out | tail -1)
+TOTAL=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$SUMMARY"); ERR=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$SUMMARY")
+FAILED=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$SUMMARY"); SKIPPED=$(sed -E 's/.*Skipped: ([0-9]+).*/\1/' <<<"$SUMMARY")
+[ -z "$SUMMARY" ] && { echo "0 passed, 1 failed"; exit 1; }
+echo "$((TOTAL - FAILED - SKIPPED - ERR)) passed, $((FAILED + ERR)) failed"
+[ "$STATUS" -eq 0 ] && [ "$TOTAL" -gt 0 ] && [ "$((FAILED + ERR))" -eq 0 ]
