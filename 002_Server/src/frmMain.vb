@@ -150,6 +150,9 @@ Public Class frmMain
         Dim RegistryKey As Microsoft.Win32.RegistryKey = Nothing
         Dim MaxTagId As Integer = -1
 
+        ' Without a licence frmMain_Load stopped before the realtime server: the start goes no further.
+        If IsNothing(RealtimeServer) Then Exit Sub
+
         If DbConnectionOpen Then
             DbCommand1.CommandText = "SELECT MAX(mpt_tag_id) FROM taglist"
             reader = DbCommand1.ExecuteReader()
