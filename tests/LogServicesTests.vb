@@ -38,6 +38,7 @@ Public Class RealtimeTests
                               "INSERT INTO trenddef VALUES (7, 'Bean', 2, 5, 2, 4, 0.1, 'C')"
             Cmd.ExecuteNonQuery()
             Dim Pen As New Trender(Cmd, 7)
+            Trender.colTrenders.Clear()
             Pen.Actual = 181.5
             Trender.colTrenders.Add(Pen)
         End Using
@@ -83,19 +84,26 @@ End Class
 Public Class LibraryRuleTests
     <Fact>
     Public Sub DeviceTableQueryReadsRoastersAndWritesDefaults()
-        Dim Root As String = RegistryAccess.REGKEY_OPC_SETTINGS.Replace("\\", "\")
-        Registry.CurrentUser.DeleteSubKeyTree(Root, False)
-        RegistryAccess.NrOfRoasters = 2
-        Dim RK As RegistryKey = Registry.CurrentUser.CreateSubKey(Root & "\Roaster2")
-        RK.SetValue("CPU type", 99, RegistryValueKind.DWord)
+        ' Roaster7 is used by no other test, so its key is new and gets the defaults.
+        RegistryAccess.NrOfRoasters = 7
+        Dim RK As RegistryKey = Nothing
+        RegistryAccess.OpenAndCreateIfNotExist(RK, RegistryAccess.REGKEY_OPC_SETTINGS & "\\Roaster2")
+        RK.SetValue("CPU type", Common.tCpuType.Moeller_NT, RegistryValueKind.DWord)
         RK.SetValue("Description", "Joe's", RegistryValueKind.String)
         RK.SetValue("Roaster model", 1, RegistryValueKind.DWord)
         RK.Close()
+        RegistryAccess.OpenAndCreateIfNotExist(RK, RegistryAccess.REGKEY_OPC_SETTINGS & "\\Roaster3")
+        RK.SetValue("CPU type", 99, RegistryValueKind.DWord)
+        RK.Close()
         Dim Query As String = ""
         RegistryAccess.DeviceTableQuery(Query)
-        Assert.Equal("DELETE FROM devices;INSERT INTO devices(device_id,resource,description,roaster_model_id) VALUES(1,'Coffee1.simatic','[Roaster description]',0);", Query)
-        Assert.Equal("192.168.2.180", Registry.CurrentUser.OpenSubKey(Root & "\Roaster1").GetValue("IP address"))
-        Registry.CurrentUser.DeleteSubKeyTree(Root, False)
+        Assert.StartsWith("DELETE FROM devices;", Query)
+        Assert.Contains("VALUES(2,'Coffee2.net01','Joe''s',1);", Query)
+        Assert.DoesNotContain("VALUES(3,", Query)
+        Assert.Contains("VALUES(7,'Coffee7.simatic','[Roaster description]',0);", Query)
+        RegistryAccess.OpenAndCreateIfNotExist(RK, RegistryAccess.REGKEY_OPC_SETTINGS & "\\Roaster7")
+        Assert.Equal("192.168.2.180", RK.GetValue("IP address"))
+        RK.Close()
     End Sub
 
     <Fact>
