@@ -122,16 +122,16 @@ Public Class clsRecipe_by_RoR
             End If
 
             AsString = GlobalsCommon.RoasterCommands_Description(ActionType)
-            If ActionType = GlobalsCommon.tRoasterCommands.Intake_Set Then
+            If ActionType = GlobalsCommon.tRoasterCommands.Override_Setpoint_Air Then
                 AsString &= " To " & GlobalsCommon.Value_C_or_F(ActionParameter, True, False)
             End If
-            If ActionType = GlobalsCommon.tRoasterCommands.Power_Set Then
+            If ActionType = GlobalsCommon.tRoasterCommands.Override_Setpoint_Power Then
                 AsString &= " To " & GlobalsCommon.TranslatePower(CInt(ActionParameter), GlobalsCommon.PwrResolution_By_Version, True)
             End If
-            If ActionType = GlobalsCommon.tRoasterCommands.Drum_Set Then
+            If ActionType = GlobalsCommon.tRoasterCommands.Override_Setpoint_Drumspeed Then
                 AsString &= " To " & ActionParameter.ToString & " Hz"
             End If
-            If ActionType = GlobalsCommon.tRoasterCommands.Discharge_Set Then
+            If ActionType = GlobalsCommon.tRoasterCommands.Override_Setpoint_ExhaustFan Then
                 AsString &= " To " & ActionParameter.ToString & " Pa"
             End If
             RLV.SubItems.Add(AsString)
@@ -468,11 +468,11 @@ Public Class clsRecipe_by_RoR
                                 RA_Follow.ActionType = GlobalsCommon.tRoasterCommands.Discharge_Close
                             Case GlobalsCommon.tRoasterCommands.Intake_Open
                                 RA_Follow.ActionType = GlobalsCommon.tRoasterCommands.Intake_Close
-                            Case GlobalsCommon.tRoasterCommands.Flavouring_On
+                            Case GlobalsCommon.tRoasterCommands.Flavouring_Start
                                 RA_Follow.ActionType = GlobalsCommon.tRoasterCommands.Flavouring_Stop
-                            Case GlobalsCommon.tRoasterCommands.Stirrer_On
+                            Case GlobalsCommon.tRoasterCommands.Stirrer_Start
                                 RA_Follow.ActionType = GlobalsCommon.tRoasterCommands.Stirrer_Stop
-                            Case GlobalsCommon.tRoasterCommands.CoolingFan_On
+                            Case GlobalsCommon.tRoasterCommands.CoolingFan_Start
                                 RA_Follow.ActionType = GlobalsCommon.tRoasterCommands.CoolingFan_Stop
                         End Select
 

@@ -32,6 +32,25 @@ Public Class frmTEST
     End Sub
 
 #Region "webcam"
+    Private Const WM_CAP_DRIVER_CONNECT As Integer = &H400 + 10
+    Private Const WM_CAP_DRIVER_DISCONNECT As Integer = &H400 + 11
+    Private Const WM_CAP_SET_PREVIEW As Integer = &H400 + 50
+    Private Const WM_CAP_SET_PREVIEWRATE As Integer = &H400 + 52
+    Private Const WM_CAP_SET_SCALE As Integer = &H400 + 53
+    Private Const WS_VISIBLE As Integer = &H10000000
+    Private Const WS_CHILD As Integer = &H40000000
+    Private Const HWND_BOTTOM As Integer = 1
+    Private Const SWP_NOMOVE As Integer = &H2
+    Private Const SWP_NOZORDER As Integer = &H4
+
+    Private hHwnd As Integer 'handle of the preview window
+    Private iDevice As Integer = 0 'index of the capture device
+
+    Private Declare Function capGetDriverDescriptionA Lib "avicap32.dll" (ByVal wDriver As Integer, ByVal lpszName As String, ByVal cbName As Integer, ByVal lpszVer As String, ByVal cbVer As Integer) As Boolean
+    Private Declare Function capCreateCaptureWindowA Lib "avicap32.dll" (ByVal lpszWindowName As String, ByVal dwStyle As Integer, ByVal x As Integer, ByVal y As Integer, ByVal nWidth As Integer, ByVal nHeight As Short, ByVal hWndParent As Integer, ByVal nID As Integer) As Integer
+    Private Declare Function SendMessage Lib "user32.dll" Alias "SendMessageA" (ByVal hWnd As Integer, ByVal Msg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    Private Declare Function SetWindowPos Lib "user32.dll" (ByVal hWnd As Integer, ByVal hWndInsertAfter As Integer, ByVal x As Integer, ByVal y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal wFlags As Integer) As Integer
+    Private Declare Function DestroyWindow Lib "user32.dll" (ByVal hWnd As Integer) As Boolean
 
     Private Sub LoadDeviceList()
         On Error Resume Next

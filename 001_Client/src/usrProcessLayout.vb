@@ -43,7 +43,7 @@ Public Class usrProcessLayout
         If Visible And RunMode And DbConnectionOpen Then
 
             Try
-                PictureBox1.Image = Image.FromFile(ImagesPath & "\\" & "ClientBackground.bmp")
+                PictureBox1.Image = Image.FromStream(IO.File.OpenRead(ImagesPath & "\\" & "ClientBackground.bmp"))
             Catch ex As Exception
                 ' A missing background image is reported, but the labels still load.
                 MsgBox(ex.ToString, MsgBoxStyle.Exclamation)
@@ -439,7 +439,7 @@ Public Class usrProcessLayout
 
             ' A new request is sent on every tick, so the values shown come from the request
             ' started on an earlier tick, at least 500 ms old.
-            RJ_Lay.StartJob(JobTypeNr.RuntimeInfo, OpcResource, TagList, Nothing)
+            RJ_Lay.StartJob(JobTypeNr.Source1_LiveTrendValues, OpcResource, TagList, Nothing)
         End If
 
     End Sub

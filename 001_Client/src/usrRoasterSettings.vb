@@ -62,7 +62,7 @@ Public Class usrRoasterSettings
     End Property
     Private ActualTemp_Large As New frmActualTemp_Large
     Private WithEvents StopWatch As New frmStopWatch
-    Private RecipeActionsLive As New frmRecipeActionsLive
+    Private RecipeActionsLive As New frmRecipeActions
     Private RJ_ReadCurrent, RJ_Set_Temp, RJ_Set_Valve, RJ_ReadErrors, RJ_ReadStatus As RemoteJob
 
     Public Online_Setp_AirTemp, Online_Setp_FanSpeed, Online_Setp_DrumSpeed, Online_Setp_Power, Online_ManualFanAllowed, Online_Setp_DrumPressure, Online_Act_DrumPressure, Online_Act_FanSpeed As Integer
@@ -335,7 +335,7 @@ Public Class usrRoasterSettings
         ' The order of these tag ids fixes the JobResults indexes read above: 58 lands in 0 (air
         ' temperature setpoint), 63 in 1, and so on up to 85 in 20. Adding, removing or reordering
         ' a tag means renumbering every JobResults index in this method.
-        RJ_ReadCurrent.StartJob(JobTypeNr.ReadCertain, Me.OpcResource, _
+        RJ_ReadCurrent.StartJob(JobTypeNr.Source2_ReadPlcValues, Me.OpcResource, _
                                 New String() {58,  63,  62,  11,  5,  4,  10,  9,  64,  61,  6,    8,    17,    70,   71,  72,   80,  1,  2, 78,   85}, Nothing)
                                 'SP - AIRTEMPERATURE
         SettingsRefresh.Enabled = True
@@ -375,7 +375,7 @@ Public Class usrRoasterSettings
                 For idx As Integer = 0 To (n_errors - 1)
                     ErrorList(idx) = CType(RoasterErrorList.Item(idx), clsErrors).mpt_tag_id
                 Next
-                RJ_ReadErrors.StartJob(JobTypeNr.ReadCertain, Me.OpcResource, ErrorList, Nothing)
+                RJ_ReadErrors.StartJob(JobTypeNr.Source2_ReadPlcValues, Me.OpcResource, ErrorList, Nothing)
             End If
             If RJ_ReadStatus.IsDone Then
                 For idx As Integer = 0 To (RoasterStatusList.Count - 1)
@@ -410,7 +410,7 @@ Public Class usrRoasterSettings
                 For idx As Integer = 0 To (RoasterStatusList.Count - 1)
                     StatusList(idx) = CType(RoasterStatusList.Item(idx), clsErrors).mpt_tag_id
                 Next
-                RJ_ReadStatus.StartJob(JobTypeNr.ReadCertain, Me.OpcResource, StatusList, Nothing)
+                RJ_ReadStatus.StartJob(JobTypeNr.Source2_ReadPlcValues, Me.OpcResource, StatusList, Nothing)
             End If
         Else
             TB_Status.Text = "Alarm: Roaster offline"
@@ -554,7 +554,7 @@ Public Class usrRoasterSettings
         ValueList(3) = Me.Online_Setp_Power
         ParamList(4) = 61
         ValueList(4) = Me.Online_Setp_DrumPressure
-        RJ_Set_Temp.StartJob(JobTypeNr.WriteCertain, Me.OpcResource, ParamList, ValueList)
+        RJ_Set_Temp.StartJob(JobTypeNr.Source3_WritePlcValues, Me.OpcResource, ParamList, ValueList)
         ' This restarts the 1500 ms response window. Until it ends, reads are not applied and the
         ' buttons stay disabled.
         ResponseTimer.Enabled = False
@@ -586,14 +586,14 @@ Public Class usrRoasterSettings
             Case tRoasterParameters.Power
                 RaiseEvent SP_Power_Change(StepSize)
                 Select Case PwrResolution_By_Version()
-                    Case PowerResolution.oneK_followU   'Step size of 1
+                    Case PowerResolution.tStepSize_1_Perc   'Step size of 1
                         ' The limit is checked only before adding, so the value may overshoot by
                         ' up to StepSize. SendDelayTimer_Tick clamps it to MaxPwr_By_Version.
                         If Online_Setp_Power < 101 Then Online_Setp_Power += StepSize
-                    Case PowerResolution.tenK_followU   'Step size of 1 (but in combination with Timing!)
+                    Case PowerResolution.tStepSize_10_Perc   'Step size of 1 (but in combination with Timing!)
                         ' This mode ignores StepSize and always steps by 1, even while holding.
                         If Online_Setp_Power < 11 Then Online_Setp_Power += 1
-                    Case PowerResolution.MR_followU     'Power levels 0 -> 0%, 1 -> 10%, 4 -> 40%, 7 -> 70% and 11 -> 100%. No intermediate steps allowed (for compatibilty with Roaster Fuzzy Logic)"
+                    Case PowerResolution.tStepSize_33_Perc     'Power levels 0 -> 0%, 1 -> 10%, 4 -> 40%, 7 -> 70% and 11 -> 100%. No intermediate steps allowed (for compatibilty with Roaster Fuzzy Logic)"
                         ' Only the levels 0, 1, 4, 7 and 11 are intended. Any other value steps by
                         ' 1 until it reaches one of them, for example 2 -> 3 -> 4.
                         Select Case Online_Setp_Power
@@ -629,11 +629,11 @@ Public Class usrRoasterSettings
             Case tRoasterParameters.DischargeValve
                 Dim ParamList() As String = {20}
                 Dim ValueList() As String = {"1"}
-                RJ_Set_Valve.StartJob(JobTypeNr.WriteCertain, Me.OpcResource, ParamList, ValueList)
+                RJ_Set_Valve.StartJob(JobTypeNr.Source3_WritePlcValues, Me.OpcResource, ParamList, ValueList)
             Case tRoasterParameters.IntakeValve
                 Dim ParamList() As String = {22}
                 Dim ValueList() As String = {"1"}
-                RJ_Set_Valve.StartJob(JobTypeNr.WriteCertain, Me.OpcResource, ParamList, ValueList)
+                RJ_Set_Valve.StartJob(JobTypeNr.Source3_WritePlcValues, Me.OpcResource, ParamList, ValueList)
         End Select
         UpdateLabelValues()
         ReStartSendDelayTimer()
@@ -646,13 +646,13 @@ Public Class usrRoasterSettings
             Case tRoasterParameters.Power
                 RaiseEvent SP_Power_Change(-StepSize)
                 Select Case PwrResolution_By_Version()
-                    Case PowerResolution.oneK_followU   'Step size of 1
+                    Case PowerResolution.tStepSize_1_Perc   'Step size of 1
                         ' The check is made before subtracting, so a step of 5 from 3 gives -2. It
                         ' is clamped to POWER_MIN before sending.
                         If Online_Setp_Power > 0 Then Online_Setp_Power -= StepSize
-                    Case PowerResolution.tenK_followU   'Step size of 1 (but in combination with Timing!)
+                    Case PowerResolution.tStepSize_10_Perc   'Step size of 1 (but in combination with Timing!)
                         If Online_Setp_Power > 0 Then Online_Setp_Power -= 1
-                    Case PowerResolution.MR_followU     'Power levels 0 -> 0%, 1 -> 10%, 4 -> 40%, 7 -> 70% and 11 -> 100%. No intermediate steps allowed (for compatibilty with Roaster Fuzzy Logic)"
+                    Case PowerResolution.tStepSize_33_Perc     'Power levels 0 -> 0%, 1 -> 10%, 4 -> 40%, 7 -> 70% and 11 -> 100%. No intermediate steps allowed (for compatibilty with Roaster Fuzzy Logic)"
                         ' This is the same ladder downward. A value off the ladder steps by 1, for
                         ' example 5 -> 4.
                         Select Case Online_Setp_Power
@@ -683,11 +683,11 @@ Public Class usrRoasterSettings
             Case tRoasterParameters.DischargeValve
                 Dim ParamList() As String = {19}
                 Dim ValueList() As String = {"1"}
-                RJ_Set_Valve.StartJob(JobTypeNr.WriteCertain, Me.OpcResource, ParamList, ValueList)
+                RJ_Set_Valve.StartJob(JobTypeNr.Source3_WritePlcValues, Me.OpcResource, ParamList, ValueList)
             Case tRoasterParameters.IntakeValve
                 Dim ParamList() As String = {21}
                 Dim ValueList() As String = {"1"}
-                RJ_Set_Valve.StartJob(JobTypeNr.WriteCertain, Me.OpcResource, ParamList, ValueList)
+                RJ_Set_Valve.StartJob(JobTypeNr.Source3_WritePlcValues, Me.OpcResource, ParamList, ValueList)
         End Select
         UpdateLabelValues()
         ReStartSendDelayTimer()

@@ -1,0 +1,78 @@
+''' <summary>
+''' The operator screen: the trend above, the process layout and the roaster panel below. It hands
+''' the foreground device's resource, id and online state to the panels.
+''' </summary>
+Public Class usrProcTrendRecipe
+
+    ''' <summary>
+    ''' The RoR recipe editor. For now it only holds the recipe whose times the roaster panel shows
+    ''' and whose actions it opens.
+    ''' </summary>
+    Public Class clsRecipeEditor_by_RoR
+        Public CurrentRecipe As New clsRecipe_by_RoR(RecipePath)
+    End Class
+
+    Public RecipeEditor_by_RoR As New clsRecipeEditor_by_RoR
+
+    Public Sub New()
+        InitializeComponent()
+        ' The trend shares the Y axis of the recipe curves; its Load gives the range to its pens.
+        TrendMod.Y_Min = Axis_Y_Min_a
+        TrendMod.Y_Max = Axis_Y_Max_a
+        TrendMod.TimeNavigationEnable = True
+        ProcessLayout.Enable_Editmode = True
+    End Sub
+
+    Public Property OpcResource() As String
+        Get
+            Return RoasterSettings.OpcResource
+        End Get
+        Set(ByVal value As String)
+            ProcessLayout.OpcResource = value
+            RoasterSettings.OpcResource = value
+        End Set
+    End Property
+
+    Public Property Device_is_Online() As Boolean
+        Get
+            Return RoasterSettings.Device_is_Online
+        End Get
+        Set(ByVal value As Boolean)
+            ProcessLayout.Device_is_Online = value
+            RoasterSettings.Device_is_Online = value
+        End Set
+    End Property
+
+    Public Property Device_ID() As Integer
+        Get
+            Return TrendMod.Device_ID
+        End Get
+        Set(ByVal value As Integer)
+            TrendMod.Device_ID = value
+        End Set
+    End Property
+
+    Private Sub usrProcTrendRecipe_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        TrendMod.PenSelectionQuery = "SELECT id,trend_desc FROM trenddef ORDER BY id"
+    End Sub
+
+    Private Sub TrendMod_TimingModusChangeRequest() Handles TrendMod.TimingModusChangeRequest
+        ' The time button switches between the live trend and the history; a recipe run keeps its
+        ' own mode.
+        Select Case TrendMod.TrendCore.TimingModus
+            Case clsTrendPen.tTimingModus.RealTime
+                TrendMod.TrendCore.TimingModus = clsTrendPen.tTimingModus.Historical
+            Case clsTrendPen.tTimingModus.Historical
+                TrendMod.TrendCore.TimingModus = clsTrendPen.tTimingModus.RealTime
+        End Select
+    End Sub
+
+    Private Sub TrendMod_KeyboardRequest() Handles TrendMod.KeyboardRequest
+        Try
+            Process.Start(KeyboardApp)
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+        End Try
+    End Sub
+
+End Class
