@@ -35,7 +35,7 @@ Public Class RealtimeTests
             Conn.Open()
             Dim Cmd As SQLiteCommand = Conn.CreateCommand
             Cmd.CommandText = "CREATE TABLE trenddef (id INTEGER, trend_desc TEXT, mpt_tag_id INTEGER, max_dev REAL, trend_type INTEGER, mpt_tag_id_setp INTEGER, eng_ratio REAL, eng_units TEXT);" & _
-                              "INSERT INTO trenddef VALUES (7, 'Bean', 2, 5, 2, 4, 0.1, 'C')"
+                              "INSERT INTO trenddef VALUES (7, 'Bean', 2, 5, 2, 4, 0.1, '°C')"
             Cmd.ExecuteNonQuery()
             Dim Pen As New Trender(Cmd, 7)
             Trender.colTrenders.Clear()
@@ -50,7 +50,7 @@ Public Class RealtimeTests
             Assert.Equal("dll_not_registered", RunJob(Client, JobTypeNr.Source3_WritePlcValues, "Coffee2.simatic", {"4"}, {"200"})(0))
             RunJob(Client, JobTypeNr.Source3_WritePlcValues, "Coffee1.simatic", {"4"}, {"200"})
             Assert.Equal("200", Tags(0, 4).NewValue)
-            Assert.Equal("181.50|5.00|0.00|0.100000|C|", RunJob(Client, JobTypeNr.Source1_LiveTrendValues, "Coffee1.simatic", {"7", "8"})(0))
+            Assert.Equal("181.50|5.00|0.00|0.100000|°C|", RunJob(Client, JobTypeNr.Source1_LiveTrendValues, "Coffee1.simatic", {"7", "8"})(0))
             Assert.Equal("-1", RunJob(Client, JobTypeNr.Source1_LiveTrendValues, "Coffee1.simatic", {"8"})(0))
             Assert.Equal("1", RunJob(Client, JobTypeNr.Source7_DeviceOnlineCheck, "Coffee1.simatic")(0))
             Assert.Equal("??", RunJob(Client, JobTypeNr.Source4_ReadDongleInfo, "Coffee1.simatic")(0))

@@ -81,7 +81,10 @@ Public Module ServerHarness
         CallPrivate(Main, "SetServerModus", ServerModi.Run_Online)
     End Sub
 
-    ''' <summary>File > Exit, then waits until the realtime server has stopped.</summary>
+    ''' <summary>
+    ''' File > Exit, then waits until the realtime server has stopped. The process goes on, so the
+    ''' port and the link forms that the program's end would free are freed here.
+    ''' </summary>
     Public Sub Stop_(ByVal Main As frmMain)
         Dim RealtimeServer As RealtimeData.clsRealtimeServer = GetPrivate(Main, "RealtimeServer")
         Main.MenuItem_Exit.PerformClick()
@@ -91,5 +94,8 @@ Public Module ServerHarness
             Threading.Thread.Sleep(20)
         Loop
         Main.Dispose()
+        CType(GetPrivate(RealtimeServer, "TcpListener"), Net.Sockets.TcpListener).Stop()
+        frmConnect_Moeller1.Dispose()
+        frmConnect_Simatic1.Dispose()
     End Sub
 End Module
