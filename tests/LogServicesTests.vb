@@ -145,5 +145,6 @@ Public Class LibraryRuleTests
         Assert.Equal(1, CInt(Login.CurrentAccessLevel))
         Login.CurrentAccessLevel = Common.tAccessLevel.none
         Assert.Equal({1, -1}, Raised.ToArray)
+        Login.Dispose()
     End Sub
 End Class
