@@ -278,7 +278,7 @@ Public Class frmConnect_Simatic
         ' Bits 12–13 pick the multiplier: 0 gives ×10 ms, 1 gives ×100, 2 gives ×1000 and 3 gives
         ' ×10000. Bits 14–15 are masked off.
         Dim Base As Object = (TimeDecimal And &H3000) >> 12
-        Dim Number As Object = Convert.ToUInt16((TimeDecimal And &HFFF).ToString("X"), &H10)
+        Dim Number As Object = Convert.ToUInt16((TimeDecimal And &HFFF).ToString("X"), 10)
         Dim TimeAsDecimal As UInteger
 
         Select Case Base
