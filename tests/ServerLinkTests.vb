@@ -89,9 +89,12 @@ Public Class ServerLinkTests
             Plc.Disconnect()
             ' The realtime server sets a written value as text (sp_air_temperature, DB2.DBW18).
             frmMain.DLL_TAGS(0, 58).NewValue = "215"
+            frmMain.DLL_TAGS(0, 22).NewValue = "1"   ' intake_open_cmd, DB2.DBX45.6
             Assert.True(WaitFor(Function() CDbl(frmMain.DLL_TAGS(0, 78).CurrentValue) = 123.4 AndAlso
-                                    CStr(frmMain.DLL_TAGS(0, 58).CurrentValue) = "215"))
+                                    CStr(frmMain.DLL_TAGS(0, 58).CurrentValue) = "215" AndAlso
+                                    CStr(frmMain.DLL_TAGS(0, 22).CurrentValue) = "True"))
             Assert.Equal(215S, ReadDbWord(18))
+            Assert.Equal(&H40S, ReadDbWord(44) And &H40S)   ' DB2 byte 45, bit 6
             Assert.StartsWith("Online:", Link.ListView1.Items(0).SubItems(2).Text)
             Assert.Equal("Offline", Link.ListView1.Items(1).SubItems(2).Text)
 
