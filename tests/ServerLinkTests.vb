@@ -106,6 +106,7 @@ Public Class ServerLinkTests
             StopWithLinks(Main)
         End Try
     End Sub
+
     <Fact>
     Public Sub SimaticTimeConversions_AndSymbolDecoding_GiveTheValuesTheirCommentsState()
         Dim Overflow As Boolean = False
@@ -148,6 +149,7 @@ Public Class ServerLinkTests
         Assert.Equal("-999", Comm.SimaticSymbol_ToValue("MW10"))
         Assert.Equal("-999", Comm.SimaticSymbol_ToValue(Nothing))
     End Sub
+
     <Fact>
     Public Sub MoellerLink_ReadsMerkers_WritesNewValues_RateOfRiseFromTag81_RetriesAnOtherAddress()
         ServerHarness.ConfigureRoasters({tCpuType.Moeller_ME, tCpuType.Moeller_NT})
@@ -196,6 +198,7 @@ Public Class ServerLinkTests
             StopWithLinks(Main)
         End Try
     End Sub
+
     <Fact>
     Public Sub MoellerSymbols_DecodeEachMerkerType_OfTheRoasterNamedInThem()
         ServerHarness.ConfigureRoasters({tCpuType.Moeller_ME})
