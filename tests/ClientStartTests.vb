@@ -39,7 +39,7 @@ Public Class ClientStartTests
         Dim Answer As New Windows.Forms.Timer With {.Interval = 200, .Enabled = True}
         AddHandler Answer.Tick, Sub()
                                     For Each Frm As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList
-                                        If Frm IsNot Main Then Dialogs.Add(Frm.GetType.Name) : Frm.Close()
+                                        If Frm IsNot Main And (Frm.GetType.Assembly Is Main.GetType.Assembly Or Frm.GetType.Name.Contains("MessageBox")) Then Dialogs.Add(Frm.GetType.Name) : Frm.Close()
                                     Next
                                 End Sub
         Try
