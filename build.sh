@@ -2,7 +2,7 @@
 # Builds the library, the programs and the tests, then runs every test under Mono and Xvfb.
 set -o pipefail
 cd "$(dirname "$0")"
-dotnet build tests/Tests.vbproj -nologo -v q || exit 1
+dotnet build stubs/Installer/Installer.vbproj -nologo -v q && dotnet build tests/Tests.vbproj -nologo -v q || exit 1
 RUNNER=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 cd tests/bin/Debug
 # The tests write the registry and the settings: they get a home of their own.
