@@ -7,7 +7,14 @@ Imports Microsoft.Win32
 Imports Xunit
 
 Public Class RealtimeTests
-    Private Shared NextPort As Integer = 19300
+    Private Shared NextPort As Integer
+
+    Private Shared Sub TakeFreePort()
+        Dim Listener As New TcpListener(Net.IPAddress.Loopback, 0)
+        Listener.Start()
+        NextPort = CType(Listener.LocalEndpoint, Net.IPEndPoint).Port
+        Listener.Stop()
+    End Sub
 
     Private Shared Function RunJob(ByVal Client As clsRealtimeClient, ByVal Type As JobTypeNr, ByVal Resource As String, Optional ByVal Items() As String = Nothing, Optional ByVal Values() As String = Nothing) As String()
         Dim Job As New RemoteJob
@@ -24,7 +31,7 @@ Public Class RealtimeTests
 
     <Fact>
     Public Sub ClientAndServerExchangeTagValuesTrendsAndPings()
-        NextPort += 1
+        TakeFreePort()
         Dim Server As New clsRealtimeServer(2, NextPort)
         Dim Tags(0, 5) As Common.MPT
         Tags(0, 2).CurrentValue = "181.5"
@@ -64,7 +71,7 @@ Public Class RealtimeTests
 
     <Fact>
     Public Sub ClientPastMaxNrOfClientsIsRefused()
-        NextPort += 1
+        TakeFreePort()
         Dim Server As New clsRealtimeServer(1, NextPort)
         Try
             Dim First As New TcpClient("127.0.0.1", NextPort)

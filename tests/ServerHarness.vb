@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Net
+Imports System.Net.NetworkInformation
 Imports System.Reflection
 Imports LogServices
 Imports Microsoft.Win32
@@ -73,6 +74,13 @@ Public Module ServerHarness
         LocalIpAddresses = Dns.GetHostEntry(Dns.GetHostName).AddressList
         frmConnect_Moeller1 = New frmConnect_Moeller
         frmConnect_Simatic1 = New frmConnect_Simatic
+        ' A Server that runs beside the tests holds the port of the settings: then any free one.
+        If IPGlobalProperties.GetIPGlobalProperties.GetActiveTcpListeners.Any(Function(L) L.Port = RealtimeServerPort) Then
+            Dim Listener As New Net.Sockets.TcpListener(IPAddress.Loopback, 0)
+            Listener.Start()
+            RealtimeServerPort = CType(Listener.LocalEndpoint, IPEndPoint).Port
+            Listener.Stop()
+        End If
         Main.GetType.GetProperty("RealtimeServer", Flags).SetValue(Main, New RealtimeData.clsRealtimeServer(MaxNrOfClients, RealtimeServerPort), Nothing)
         If DbConnectionOpen Then CallPrivate(Main, "EnableAuthorisation")
         If Admin Then CType(GetPrivate(Main, "LoginForm"), LoginForm).CurrentAccessLevel = Common.tAccessLevel.fulladmin
