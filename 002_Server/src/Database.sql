@@ -123,8 +123,8 @@ INSERT INTO trenddef (id, trend_desc, mpt_tag_id, max_dev, trend_type, mpt_tag_i
 (7,'Heartbeat',3,0,1,0,1,'',1),
 (8,'Work order',0,0,7,0,1,'',1);
 
--- event_type: 4 alarm, 1 bit on. The tag events come first: the Server's event scan stops at
--- the first event without a tag (mpt_tag_id 0), which the Client's recipe events are.
+-- event_type: 4 alarm, 1 bit on, 2 counter. The tag events come first: the Server's event scan
+-- stops at the first event without a tag (mpt_tag_id 0), which the Client's recipe events are.
 INSERT INTO eventdef (event_id, mpt_tag_id, event_desc, event_type) VALUES
 (1,23,'Alarm 1',4),
 (2,24,'Alarm 2',4),
@@ -133,6 +133,7 @@ INSERT INTO eventdef (event_id, mpt_tag_id, event_desc, event_type) VALUES
 (10,65,'Roasting',1),
 (11,68,'Cooling down',1),
 (12,5,'Discharge valve open',1),
+(13,66,'Batch counter',2),
 (100,0,'Recipe play start',1),
 (101,0,'Recipe play finish',1),
 (102,0,'Recipe play abort',1),
