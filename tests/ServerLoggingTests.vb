@@ -35,9 +35,9 @@ Public Class ServerLoggingTests
     End Sub
 
     ''' <summary>
-    ''' S6: a simulated roaster is online (its heartbeat moves): the logged pens get a row a log
-    ''' interval; 4 h without events puts the logger in standby and stops them; job 9 wakes it;
-    ''' with No standby it does not fall asleep.
+    ''' S6: a simulated roaster is online (its heartbeat moves): the logged pens get a row each log
+    ''' interval (the setting, 3 s by default); 4 h without events puts the logger in standby and
+    ''' stops them; job 9 wakes it; with No standby it does not fall asleep.
     ''' </summary>
     <Fact>
     Public Sub TrendLogging_LogsWhileOnline_StandbyStopsIt_Job9AndNoStandbyKeepItGoing()
@@ -52,7 +52,7 @@ Public Class ServerLoggingTests
             For Each TS As Object In Column("SELECT time FROM trenddata WHERE id = 1 ORDER BY time")
                 Times.Add(New clsSortableTime(Nothing, CStr(TS)).DT)
             Next
-            Assert.True(Times(1).Subtract(Times(0)).TotalMilliseconds >= 900)
+            Assert.True(Times(1).Subtract(Times(0)).TotalMilliseconds >= TrendingInterval - 100)
             Assert.Equal("Online (active)", Logger.Label4.Text)
 
             Logger.GetType.GetField("TS_LastEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Logger, Now.AddHours(-4))

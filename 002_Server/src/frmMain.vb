@@ -197,6 +197,7 @@ Public Class frmMain
                 oLogger.Dock = DockStyle.Fill
                 oLogger.OpcResource = DeviceResource
                 oLogger.Device_ID = DeviceId
+                oLogger.TrendingInterval = TrendingInterval
                 Dim NewTab As New TabPage
                 NewTab.Controls.Add(oLogger)
                 NewTab.Name = "TabPage" & Device_Loggers.Count + 1
