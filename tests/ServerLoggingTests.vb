@@ -37,7 +37,7 @@ Public Class ServerLoggingTests
     ''' <summary>
     ''' S6: a simulated roaster is online (its heartbeat moves): the logged pens get a row each log
     ''' interval (the setting, 3 s by default); 4 h without events puts the logger in standby and
-    ''' stops them; job 9 wakes it; with No standby it does not fall asleep.
+    ''' stops them; job 9 wakes it, and so does Mode > No standby, after which it stays awake.
     ''' </summary>
     <Fact>
     Public Sub TrendLogging_LogsWhileOnline_StandbyStopsIt_Job9AndNoStandbyKeepItGoing()
@@ -55,20 +55,23 @@ Public Class ServerLoggingTests
             Assert.True(Times(1).Subtract(Times(0)).TotalMilliseconds >= TrendingInterval - 100)
             Assert.Equal("Online (active)", Logger.Label4.Text)
 
-            Logger.GetType.GetField("TS_LastEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Logger, Now.AddHours(-4))
+            FourHoursWithoutEvents(Logger)
             Assert.True(PumpUntil(Function() Logger.Label4.Text = "Online (standby)"))
             Dim Rows As Object = Scalar("SELECT COUNT(*) FROM trenddata")
-            PumpUntil(Function() False, 6)
+            PumpUntil(Function() False, 7)
             Assert.Equal(Rows, Scalar("SELECT COUNT(*) FROM trenddata"))
 
             Assert.Equal({""}, ClientJob(JobTypeNr.Source9_WakeUpDatalogger, "Coffee1.simatic"))
             Assert.True(PumpUntil(Function() Scalar("SELECT COUNT(*) FROM trenddata") > Rows))
             Assert.Equal("Online (active)", Logger.Label4.Text)
 
+            FourHoursWithoutEvents(Logger)
+            Assert.True(PumpUntil(Function() Logger.Label4.Text = "Online (standby)"))
             Main.Mode_NoStandby.PerformClick()
             Assert.True(Main.Mode_NoStandby.Checked)
-            Logger.GetType.GetField("TS_LastEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Logger, Now.AddHours(-4))
-            PumpUntil(Function() False, 2)
+            Assert.True(PumpUntil(Function() Logger.Label4.Text = "Online (active)"))
+            FourHoursWithoutEvents(Logger)
+            PumpUntil(Function() False, 3.5)
             Assert.Equal("Online (active)", Logger.Label4.Text)
         Finally
             [Stop](Main)
@@ -77,36 +80,43 @@ Public Class ServerLoggingTests
 
     ''' <summary>
     ''' S7: through the link to the PLC, bit tag 65 (event 10, bit on) going from 0 to 1 adds an
-    ''' eventlog row, sets eventdef.actual_value and wakes the logger from standby; counter tag
-    ''' 66 (event 13) is not logged; going back to 0 is not logged but sets actual_value.
+    ''' eventlog row, sets eventdef.actual_value and wakes the logger from standby; back to 0 it
+    ''' sets actual_value only. Counter tag 66 (event 13) is never logged; alarm tag 23 (event 1)
+    ''' is logged both ways.
     ''' </summary>
     <Fact>
-    Public Sub EventLogging_BitOnLogsTheRisingEdgeOnly_CounterIsNotLogged_EventWakesTheLogger()
+    Public Sub EventLogging_BitOnLogsTheRisingEdge_CounterNone_AlarmBoth_AnEventWakesTheLogger()
         Dim Main As frmMain = Start("127.0.0.1")
         Try
             Dim Logger As usrDeviceLogger = CType(ServerHarness.GetPrivate(Main, "Device_Loggers"), ArrayList)(0)
-            frmMain.DLL_TAGS(0, 65).NewValue = "0"
-            frmMain.DLL_TAGS(0, 66).NewValue = "0"
-            Assert.True(PumpUntil(Function() CStr(frmMain.DLL_TAGS(0, 65).CurrentValue) = "False" And CStr(frmMain.DLL_TAGS(0, 66).CurrentValue) = "False"))
+            SetTags("0", 65, 66, 23)
+            Assert.True(PumpUntil(Function() CStr(frmMain.DLL_TAGS(0, 65).CurrentValue) = "False" And CStr(frmMain.DLL_TAGS(0, 23).CurrentValue) = "False"))
             PumpUntil(Function() False, 0.5)
-            Logger.GetType.GetField("TS_LastEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Logger, Now.AddHours(-4))
+            FourHoursWithoutEvents(Logger)
             Assert.True(PumpUntil(Function() ServerHarness.GetPrivate(Logger, "Device_Standby")))
 
-            frmMain.DLL_TAGS(0, 65).NewValue = "1"
-            frmMain.DLL_TAGS(0, 66).NewValue = "1"
+            SetTags("1", 65, 66, 23)
             Assert.True(PumpUntil(Function() Scalar("SELECT COUNT(*) FROM eventlog WHERE event_id = 10") > 0))
             Assert.Equal(1L, Scalar("SELECT signal_level FROM eventlog WHERE event_id = 10 AND device_id = 1"))
             Assert.Equal(1L, Scalar("SELECT actual_value FROM eventdef WHERE event_id = 10"))
             Assert.False(ServerHarness.GetPrivate(Logger, "Device_Standby"))
-            PumpUntil(Function() False, 0.5)
+            Assert.True(PumpUntil(Function() Scalar("SELECT actual_value FROM eventdef WHERE event_id = 13") = 1L))
             Assert.Equal(0L, Scalar("SELECT COUNT(*) FROM eventlog WHERE event_id = 13"))
 
-            frmMain.DLL_TAGS(0, 65).NewValue = "0"
+            SetTags("0", 65, 23)
             Assert.True(PumpUntil(Function() Scalar("SELECT actual_value FROM eventdef WHERE event_id = 10") = 0L))
             Assert.Equal(1L, Scalar("SELECT COUNT(*) FROM eventlog WHERE event_id = 10"))
+            Assert.Equal({0L, 1L}, Column("SELECT signal_level FROM eventlog WHERE event_id = 1 ORDER BY event_seq DESC LIMIT 2").ToArray)
         Finally
             [Stop](Main)
         End Try
+    End Sub
+
+    ''' <summary>Values for tags of device 1, as the realtime server sets a client's write.</summary>
+    Private Sub SetTags(ByVal Value As String, ByVal ParamArray Tags() As Integer)
+        For Each Tag As Integer In Tags
+            frmMain.DLL_TAGS(0, Tag).NewValue = Value
+        Next
     End Sub
 
     Private Shared Starts As Integer
@@ -142,6 +152,11 @@ Public Class ServerLoggingTests
     Private Sub StopLinkForms()
         If frmConnect_Simatic1 IsNot Nothing Then frmConnect_Simatic1.Dispose()
         If frmConnect_Moeller1 IsNot Nothing Then frmConnect_Moeller1.Dispose()
+    End Sub
+
+    ''' <summary>The logger's last event (or wake-up) 4 h back, as if no event had come since.</summary>
+    Private Sub FourHoursWithoutEvents(ByVal Logger As usrDeviceLogger)
+        Logger.GetType.GetField("TS_LastEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Logger, Now.AddHours(-4))
     End Sub
 
     Private Function PumpUntil(ByVal Done As Func(Of Boolean), Optional ByVal Seconds As Double = 10) As Boolean
