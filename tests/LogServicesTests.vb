@@ -9,7 +9,7 @@ Imports Xunit
 Public Class RealtimeTests
     Private Shared NextPort As Integer = 19300
 
-    Private Shared Function RunJob(ByVal Client As clsRealtimeClient, ByVal Type As JobTypeNr, ByVal Resource As String, Optional ByVal Items() As String = Nothing, Optional ByVal Values() As String = Nothing) As String()
+    Friend Shared Function RunJob(ByVal Client As clsRealtimeClient, ByVal Type As JobTypeNr, ByVal Resource As String, Optional ByVal Items() As String = Nothing, Optional ByVal Values() As String = Nothing) As String()
         Dim Job As New RemoteJob
         Client.JobList.Add(Job)
         Job.StartJob(Type, Resource, Items, Values)

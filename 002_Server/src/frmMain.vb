@@ -247,6 +247,7 @@ Public Class frmMain
                 RegistryAccess.OpenAndCreateIfNotExist(RegistryKey, "Software\\Meltavik Coffee Roasters\\PC Link V5\\Roaster" & (I + 1))
                 Logger.ConnectionType = RegistryKey.GetValue("Connection type")
                 Logger.CpuType = RegistryKey.GetValue("CPU type")
+                Logger.TrendingInterval = TrendingInterval
             Next
         End If
 

@@ -270,7 +270,7 @@ ConsiderNextLoop:
 
                 'send message
                 IsBusy = True
-                PlcMsgBuffer = System.Text.Encoding.Default.GetBytes(Message)
+                PlcMsgBuffer = System.Text.Encoding.GetEncoding("iso-8859-1").GetBytes(Message)
                 Try
                     TransactionStart = Now
                     RTClient.GetStream.Write(PlcMsgBuffer, 0, Message.Length)
@@ -282,7 +282,7 @@ ConsiderNextLoop:
 
                     If RTClient.GetStream.DataAvailable Then
                         NumberOfBytesRecv = RTClient.GetStream.Read(PlcRcvBuffer, 0, BYTE_BUFFERSIZE)
-                        ReceivedAnswer = System.Text.Encoding.Default.GetString(PlcRcvBuffer, 0, NumberOfBytesRecv)
+                        ReceivedAnswer = System.Text.Encoding.GetEncoding("iso-8859-1").GetString(PlcRcvBuffer, 0, NumberOfBytesRecv)
 
                         'check for valid answer
                         If ReceivedAnswer.Length >= 10 Then
@@ -428,6 +428,7 @@ CloseThisServerJob:
             Do While ClientCount > 0
                 Thread.Sleep(100)
             Loop
+            TcpListener.Stop()
             ServerIdle = True
             RaiseEvent Terminated()
         End Sub
@@ -624,7 +625,7 @@ CloseThisServerJob:
                 If DataAvailable And Not StopListening Then
                     LastActivity = Now
                     'if incomming item set the values
-                    ReceivedAnswer = System.Text.Encoding.Default.GetString(PlcRcvBuffer, 0, NumberOfBytesRecv)
+                    ReceivedAnswer = System.Text.Encoding.GetEncoding("iso-8859-1").GetString(PlcRcvBuffer, 0, NumberOfBytesRecv)
                     Message = "error not recognized"
                     If ReceivedAnswer.Length >= 10 Then
                         If IsNumeric(ReceivedAnswer.Substring(0, 9)) Then
@@ -638,7 +639,7 @@ CloseThisServerJob:
 
                     TotalBytesRecvd = Message.Length + 10
                     Message = TotalBytesRecvd.ToString("D09") & "#" & Message
-                    PlcMsgBuffer = System.Text.Encoding.Default.GetBytes(Message)
+                    PlcMsgBuffer = System.Text.Encoding.GetEncoding("iso-8859-1").GetBytes(Message)
                     NewSocket.Send(PlcMsgBuffer, Message.Length, Net.Sockets.SocketFlags.None)
                     ReplyCounter += 1
                     RaiseEvent Message("Replies:" & ReplyCounter.ToString)
