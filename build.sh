@@ -7,7 +7,7 @@ RUNNER=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.co
 cd tests/bin/Debug
 # The tests write the registry and the settings: they get a home of their own.
 export HOME=$(mktemp -d)
-MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono "$RUNNER" Tests.dll -noappdomain -parallel none "$@" 2>&1 | tee /tmp/xunit.out
+MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono "$RUNNER" Tests.exe -noappdomain -parallel none "$@" 2>&1 | tee /tmp/xunit.out
 STATUS=$?
 SUMMARY=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" /tmp/xunit.out | tail -1)
 TOTAL=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$SUMMARY"); ERR=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$SUMMARY")
