@@ -94,6 +94,7 @@ Public Class ServerJobsTests
             Assert.Equal("COM3", Registry.CurrentUser.OpenSubKey(Key).GetValue("Comport"))
         Finally
             Registry.CurrentUser.DeleteSubKeyTree(Key, False)
+            ServerHarness.ConfigureRoasters({Common.tCpuType.S7_300, Common.tCpuType.S7_1200})
         End Try
     End Sub
 
