@@ -22,11 +22,12 @@ Public Class ServerJobsTests
     Private Shared Sub WithDialogs(ByVal Opens As Action, ByVal Answer As Action(Of Form))
         Dim Answered As New List(Of Form)
         Dim T As New Timer With {.Interval = 200}
-        AddHandler T.Tick, Sub()
-                               For Each F As Form In Application.OpenForms
-                                   If F.Modal And Not Answered.Contains(F) Then Answered.Add(F) : F.BeginInvoke(Answer, F) : Exit For
-                               Next
-                           End Sub
+        AddHandler T.Tick,
+            Sub()
+                For Each F As Form In Application.OpenForms
+                    If F.Modal And Not Answered.Contains(F) Then Answered.Add(F) : F.BeginInvoke(Answer, F) : Exit For
+                Next
+            End Sub
         T.Start()
         Try
             Opens()
@@ -136,11 +137,12 @@ Public Class ServerJobsTests
         ServerHarness.ConfigureRoasters({Common.tCpuType.S7_1200})
         Dim Main As frmMain = ServerHarness.StartBehindLicence(Admin:=True)
         Try
-            WithDialogs(Sub() Main.MenuItem3.PerformClick(), Sub(F)
-                                                                 Dim S As frmSettings = F
-                                                                 S.NumericUpDown1.Value = 5 : S.NumericUpDown2.Value = 20 : S.TextBox5.Text = "9106"
-                                                                 S.Button_OK.PerformClick()
-                                                             End Sub)
+            WithDialogs(Sub() Main.MenuItem3.PerformClick(),
+                Sub(F)
+                    Dim S As frmSettings = F
+                    S.NumericUpDown1.Value = 5 : S.NumericUpDown2.Value = 20 : S.TextBox5.Text = "9106"
+                    S.Button_OK.PerformClick()
+                End Sub)
             Assert.Equal({"5", "20", "9106"}, {GetSetting("MeltavikLogServerV5", "Settings", "Loginterval"), GetSetting("MeltavikLogServerV5", "Settings", "MaxLogfileSize"), GetSetting("MeltavikLogServerV5", "Settings", "RealtimeServerPort")})
             Assert.Equal(5000, Logger(Main).Timer_Slow.Interval)
             ServerHarness.Stop_(Main)
@@ -153,27 +155,32 @@ Public Class ServerJobsTests
         End Try
     End Sub
 
+    ''' <summary>File > Login with Password; gives the text of the message box that follows, if any.</summary>
+    Private Shared Function LogIn(ByVal Main As frmMain, ByVal Password As String) As String
+        Dim Said As String = ""
+        WithDialogs(Sub() Main.MenuItem_Login.PerformClick(),
+            Sub(F)
+                If TypeOf F Is LoginForm Then
+                    CType(F, LoginForm).TextBox_Password.Text = Password
+                    CType(F, LoginForm).Button_OK.PerformClick()
+                Else
+                    Said = ServerHarness.GetPrivate(F, "msgbox_text")
+                    F.Close()
+                End If
+            End Sub)
+        Return Said
+    End Function
+
     ''' <summary>S11: only the right password enables the Mode and Extra menus; Logout disables them.</summary>
     <Fact>
     Public Sub Login_RightPasswordEnablesTheMenus_WrongOneDoesNot_LogoutDisables()
         ServerHarness.ConfigureRoasters({Common.tCpuType.S7_1200})
         Dim Main As frmMain = ServerHarness.StartBehindLicence()
-        Dim Said As String = ""
-        Dim LogIn As Action(Of String) = Sub(Password) WithDialogs(Sub() Main.MenuItem_Login.PerformClick(), Sub(F)
-                                                                                                                   If TypeOf F Is LoginForm Then
-                                                                                                                       CType(F, LoginForm).TextBox_Password.Text = Password
-                                                                                                                       CType(F, LoginForm).Button_OK.PerformClick()
-                                                                                                                   Else
-                                                                                                                       Said = ServerHarness.GetPrivate(F, "msgbox_text")
-                                                                                                                       F.Close()
-                                                                                                                   End If
-                                                                                                               End Sub)
         Try
             Assert.False(Main.MenuItem_Mode.Enabled Or Main.MenuItem_Extra.Enabled)
-            LogIn("wrong")
-            Assert.Contains("Wrong password", Said)
+            Assert.Contains("Wrong password", LogIn(Main, "wrong"))
             Assert.False(Main.MenuItem_Mode.Enabled Or Main.MenuItem_Extra.Enabled)
-            LogIn("settings")
+            LogIn(Main, "settings")
             Assert.True(Main.MenuItem_Mode.Enabled And Main.MenuItem_Extra.Enabled)
             Main.MenuItem_Logout.PerformClick()
             Assert.False(Main.MenuItem_Mode.Enabled Or Main.MenuItem_Extra.Enabled)
@@ -224,10 +231,11 @@ Public Class ServerJobsTests
         Dim Link As Object = frmConnect_Simatic1.RoasterModules(0)
         Try
             Dim About As Form = Nothing
-            WithDialogs(Sub() Main.MenuItem_About.PerformClick(), Sub(F)
-                                                                      About = F
-                                                                      CType(F, frmAbout).Btn_Ok.PerformClick()
-                                                                  End Sub)
+            WithDialogs(Sub() Main.MenuItem_About.PerformClick(),
+                Sub(F)
+                    About = F
+                    CType(F, frmAbout).Btn_Ok.PerformClick()
+                End Sub)
             Assert.IsType(Of frmAbout)(About)
             Main.Hide()
             Main.NotifyIcon1.Visible = True
