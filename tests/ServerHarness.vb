@@ -91,7 +91,7 @@ Public Module ServerHarness
 
     ''' <summary>
     ''' File > Exit, then waits until the realtime server has stopped. The process goes on, so the
-    ''' port and the link forms that the program's end would free are freed here.
+    ''' link forms that the program's end would stop are disposed here.
     ''' </summary>
     Public Sub Stop_(ByVal Main As frmMain)
         Dim RealtimeServer As RealtimeData.clsRealtimeServer = GetPrivate(Main, "RealtimeServer")
@@ -102,7 +102,6 @@ Public Module ServerHarness
             Threading.Thread.Sleep(20)
         Loop
         Main.Dispose()
-        CType(GetPrivate(RealtimeServer, "TcpListener"), Net.Sockets.TcpListener).Stop()
         frmConnect_Moeller1.Dispose()
         frmConnect_Simatic1.Dispose()
     End Sub

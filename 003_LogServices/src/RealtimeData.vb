@@ -428,6 +428,7 @@ CloseThisServerJob:
             Do While ClientCount > 0
                 Thread.Sleep(100)
             Loop
+            TcpListener.Stop()
             ServerIdle = True
             RaiseEvent Terminated()
         End Sub
