@@ -12,7 +12,7 @@ Public Class frmAbout
         Me.Close()
     End Sub
 
-    Private Sub frmAbout_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub frmAbout_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated, MyBase.Shown
         Dim RndInt As Integer
         Dim Rnd_4chars As String
         Dim InstallationId As String

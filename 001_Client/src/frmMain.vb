@@ -21,6 +21,8 @@ Public Class frmMain
         ModeFahrenheit = CBool(GetSetting(APPNAME, SETTING, "ModeFahrenheit", "False"))
         ServerApp = GetSetting(APPNAME, SETTING, "ServerApp", "")
         KeyboardApp = GetSetting(APPNAME, SETTING, "KeyboardApp", "")
+        ShowIntakeControls = CBool(GetSetting(APPNAME, SETTING, "ShowIntakeControls", "False"))
+        ShowDischargeControls = CBool(GetSetting(APPNAME, SETTING, "ShowDischargeControls", "False"))
         Device_ID_Foreground = CInt(GetSetting(APPNAME, SETTING, "Device_ID_Foreground", "1"))
         NrOfHours_Default = CDbl(GetSetting(APPNAME, SETTING, "NrOfHours_Default", "1"))
         MainForm = Me
