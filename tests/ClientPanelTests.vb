@@ -146,17 +146,17 @@ Public Class ClientPanelTests
     Public Sub LargeTemperatureAndStopwatch_OpenFromThePanel_ShowLiveValuesAndElapsedTime()
         Dim Srv As Server.frmMain = Nothing
         Dim Main As Client.frmMain = Start(Srv)
+        Dim P As Client.usrRoasterSettings = Panel(Main)
+        Dim Large As Client.frmActualTemp_Large = ServerHarness.GetPrivate(P, "ActualTemp_Large")
+        Dim Watch As Client.frmStopWatch = ServerHarness.GetPrivate(P, "StopWatch")
         Try
-            Dim P As Client.usrRoasterSettings = Panel(Main)
             ServerHarness.CallPrivate(P.PictureBox6, "OnClick", EventArgs.Empty)
-            Dim Large As Client.frmActualTemp_Large = ServerHarness.GetPrivate(P, "ActualTemp_Large")
             Assert.True(Large.Visible)
             Assert.True(PumpUntil(Function() Large.tSet = "180°C" And Large.tAirAct = P.LB_AirAct.Text And Large.tBeanRoR = P.LB_RoRAct.Text))
             Dim Air As String = Large.tAirAct
             Assert.True(PumpUntil(Function() Large.tAirAct <> Air))
 
             ServerHarness.CallPrivate(P.PictureBox5, "OnClick", EventArgs.Empty)
-            Dim Watch As Client.frmStopWatch = ServerHarness.GetPrivate(P, "StopWatch")
             Assert.True(Watch.Visible)
             Watch.BT_Start.PerformClick()
             Assert.True(PumpUntil(Function() TimeSpan.Parse(Watch.LB_Elapsed.Text).TotalSeconds >= 1))
@@ -169,6 +169,9 @@ Public Class ClientPanelTests
             PumpUntil(Function() False, 0.5)
             Assert.Equal(Stopped, Watch.LB_Elapsed.Text)
         Finally
+            ' Closing only hides them, and they stay open when their owner closes.
+            Large.Dispose()
+            Watch.Dispose()
             [Stop](Main, Srv)
         End Try
     End Sub
