@@ -40,7 +40,8 @@ Public Class ClientPanelTests
     ''' <summary>
     ''' The Server in Simulation on a free port, its link to roaster 1's PLC dropped so that
     ''' SimulationCurve feeds the roaster; then the Client started on it (a realtime client logged
-    ''' off by an earlier Client does not connect again), until the roaster shows online.
+    ''' off by an earlier Client does not connect again), until the roaster shows online (the tests
+    ''' check it in their Try, so that Stop runs).
     ''' </summary>
     Private Shared Function Start(ByRef Srv As Server.frmMain) As Client.frmMain
         ServerHarness.ConfigureRoasters({Common.tCpuType.S7_1200})
@@ -57,7 +58,7 @@ Public Class ClientPanelTests
         RealtimeClient = New clsRealtimeClient
         Dim Main As New Client.frmMain
         Main.Show()
-        Assert.True(PumpUntil(Function() Panel(Main).Device_is_Online))
+        PumpUntil(Function() Panel(Main).Device_is_Online)
         Return Main
     End Function
 
@@ -214,6 +215,8 @@ Public Class ClientPanelTests
     ''' </summary>
     <Fact>
     Public Sub About_ShowsVersionDongleHoursPlcVersion_RefusesAWrongReleaseCode()
+        PlcVersionNr = 0
+        Dongle_Name = ""
         Dim Srv As Server.frmMain = Nothing
         Dim Main As Client.frmMain = Start(Srv)
         Dim Shown, Refusal As String
@@ -309,6 +312,7 @@ Public Class ClientPanelTests
     Public Sub Setpoints_AreClampedToTheirLimitsBeforeTheyAreWritten()
         Dim P As Client.usrRoasterSettings = NewPanel()
         Dim Written As RemoteJob = ServerHarness.GetPrivate(P, "RJ_Set_Temp")
+        Dim Saved As Integer() = {T_Max_Setp, PlcVersionNr}
         T_Max_Setp = 250
         PlcVersionNr = 540
         P.Online_Setp_MinDrumPressure = 20
@@ -326,6 +330,8 @@ Public Class ClientPanelTests
                 Assert.EndsWith("#5;" & Case_.Item2 & "#", Written.OutgoingMessage)
             Next
         Finally
+            T_Max_Setp = Saved(0)
+            PlcVersionNr = Saved(1)
             P.UnregisterFromRealtimeClient()
             P.Dispose()
         End Try
@@ -338,6 +344,7 @@ Public Class ClientPanelTests
     <Fact>
     Public Sub PowerSteps_FollowThePowerResolution()
         Dim P As Client.usrRoasterSettings = NewPanel()
+        Dim SavedVersion As Integer = PlcVersionNr
         P.Device_is_Online = True
         ServerHarness.CallPrivate(P, "SelectParameter", Param.Power)
         Dim Steps = Function(Start As Integer, Up As Boolean, StepSize As Integer, Count As Integer) As String
@@ -361,6 +368,7 @@ Public Class ClientPanelTests
             Assert.Equal("66% 33% Off Auto Auto 33%", Steps(11, False, 1, 5) & " " & Steps(5, False, 1, 1))
         Finally
             ThreeStageBurner = False
+            PlcVersionNr = SavedVersion
             P.UnregisterFromRealtimeClient()
             P.Dispose()
         End Try
