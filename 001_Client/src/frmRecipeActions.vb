@@ -88,10 +88,13 @@ Public Class frmRecipeActions
 
     Private Sub PB_Ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PB_Ok.Click
         DialogResult = DialogResult.OK
+        ' The roaster panel shows this dialog modeless as its live view, which DialogResult does not close.
+        If Not Modal Then Hide()
     End Sub
 
     Private Sub PB_Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PB_Cancel.Click
         DialogResult = DialogResult.Cancel
+        If Not Modal Then Hide()
     End Sub
 
 End Class

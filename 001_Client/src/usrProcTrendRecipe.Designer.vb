@@ -30,6 +30,11 @@ Partial Class usrProcTrendRecipe
         Me.ProcessLayout = New Client.usrProcessLayout()
         Me.SC_Settings = New System.Windows.Forms.SplitContainer()
         Me.RoasterSettings = New Client.usrRoasterSettings()
+        Me.TC_Recipes = New System.Windows.Forms.TabControl()
+        Me.TP_RoR = New System.Windows.Forms.TabPage()
+        Me.RecipeEditor_by_RoR = New Client.usrRecipeEditor_RoR()
+        Me.TP_Air = New System.Windows.Forms.TabPage()
+        Me.TP_Bean = New System.Windows.Forms.TabPage()
         CType(Me.SC_Main, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SC_Main.Panel1.SuspendLayout()
         Me.SC_Main.Panel2.SuspendLayout()
@@ -40,7 +45,10 @@ Partial Class usrProcTrendRecipe
         Me.SC_Bottom.SuspendLayout()
         CType(Me.SC_Settings, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SC_Settings.Panel1.SuspendLayout()
+        Me.SC_Settings.Panel2.SuspendLayout()
         Me.SC_Settings.SuspendLayout()
+        Me.TC_Recipes.SuspendLayout()
+        Me.TP_RoR.SuspendLayout()
         Me.SuspendLayout()
         '
         'SC_Main
@@ -84,7 +92,7 @@ Partial Class usrProcTrendRecipe
         '
         Me.SC_Bottom.Panel2.Controls.Add(Me.SC_Settings)
         Me.SC_Bottom.Size = New System.Drawing.Size(1024, 336)
-        Me.SC_Bottom.SplitterDistance = 500
+        Me.SC_Bottom.SplitterDistance = 250
         Me.SC_Bottom.TabIndex = 0
         '
         'ProcessLayout
@@ -92,20 +100,24 @@ Partial Class usrProcTrendRecipe
         Me.ProcessLayout.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ProcessLayout.Location = New System.Drawing.Point(0, 0)
         Me.ProcessLayout.Name = "ProcessLayout"
-        Me.ProcessLayout.Size = New System.Drawing.Size(500, 336)
+        Me.ProcessLayout.Size = New System.Drawing.Size(250, 336)
         Me.ProcessLayout.TabIndex = 0
         '
         'SC_Settings
         '
         Me.SC_Settings.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.SC_Settings.FixedPanel = System.Windows.Forms.FixedPanel.Panel1
         Me.SC_Settings.Location = New System.Drawing.Point(0, 0)
         Me.SC_Settings.Name = "SC_Settings"
         '
         'SC_Settings.Panel1
         '
         Me.SC_Settings.Panel1.Controls.Add(Me.RoasterSettings)
-        Me.SC_Settings.Panel2Collapsed = True
-        Me.SC_Settings.Size = New System.Drawing.Size(520, 336)
+        '
+        'SC_Settings.Panel2
+        '
+        Me.SC_Settings.Panel2.Controls.Add(Me.TC_Recipes)
+        Me.SC_Settings.Size = New System.Drawing.Size(770, 336)
         Me.SC_Settings.SplitterDistance = 490
         Me.SC_Settings.TabIndex = 0
         '
@@ -116,6 +128,56 @@ Partial Class usrProcTrendRecipe
         Me.RoasterSettings.Name = "RoasterSettings"
         Me.RoasterSettings.Size = New System.Drawing.Size(520, 336)
         Me.RoasterSettings.TabIndex = 0
+        '
+        'TC_Recipes
+        '
+        Me.TC_Recipes.Controls.Add(Me.TP_RoR)
+        Me.TC_Recipes.Controls.Add(Me.TP_Air)
+        Me.TC_Recipes.Controls.Add(Me.TP_Bean)
+        Me.TC_Recipes.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TC_Recipes.Location = New System.Drawing.Point(0, 0)
+        Me.TC_Recipes.Name = "TC_Recipes"
+        Me.TC_Recipes.SelectedIndex = 0
+        Me.TC_Recipes.Size = New System.Drawing.Size(276, 336)
+        Me.TC_Recipes.TabIndex = 0
+        '
+        'TP_RoR
+        '
+        Me.TP_RoR.Controls.Add(Me.RecipeEditor_by_RoR)
+        Me.TP_RoR.Location = New System.Drawing.Point(4, 22)
+        Me.TP_RoR.Name = "TP_RoR"
+        Me.TP_RoR.Size = New System.Drawing.Size(268, 310)
+        Me.TP_RoR.TabIndex = 0
+        Me.TP_RoR.Text = "RoR"
+        Me.TP_RoR.UseVisualStyleBackColor = True
+        '
+        'RecipeEditor_by_RoR
+        '
+        Me.RecipeEditor_by_RoR.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.RecipeEditor_by_RoR.Location = New System.Drawing.Point(0, 0)
+        Me.RecipeEditor_by_RoR.Name = "RecipeEditor_by_RoR"
+        Me.RecipeEditor_by_RoR.Size = New System.Drawing.Size(268, 310)
+        Me.RecipeEditor_by_RoR.TabIndex = 0
+        '
+        'TP_Air
+        '
+        ' usrRecipeEditor_Air (Dock Fill) goes here.
+        Me.TP_Air.Location = New System.Drawing.Point(4, 22)
+        Me.TP_Air.Name = "TP_Air"
+        Me.TP_Air.Size = New System.Drawing.Size(268, 310)
+        Me.TP_Air.TabIndex = 1
+        Me.TP_Air.Text = "Air"
+        Me.TP_Air.UseVisualStyleBackColor = True
+        '
+        'TP_Bean
+        '
+        ' usrRecipeEditor_Bean (Dock Fill) goes here.
+        Me.TP_Bean.Location = New System.Drawing.Point(4, 22)
+        Me.TP_Bean.Name = "TP_Bean"
+        Me.TP_Bean.Size = New System.Drawing.Size(268, 310)
+        Me.TP_Bean.TabIndex = 2
+        Me.TP_Bean.Text = "Bean"
+        Me.TP_Bean.UseVisualStyleBackColor = True
         '
         'usrProcTrendRecipe
         '
@@ -133,8 +195,11 @@ Partial Class usrProcTrendRecipe
         CType(Me.SC_Bottom, System.ComponentModel.ISupportInitialize).EndInit()
         Me.SC_Bottom.ResumeLayout(False)
         Me.SC_Settings.Panel1.ResumeLayout(False)
+        Me.SC_Settings.Panel2.ResumeLayout(False)
         CType(Me.SC_Settings, System.ComponentModel.ISupportInitialize).EndInit()
         Me.SC_Settings.ResumeLayout(False)
+        Me.TC_Recipes.ResumeLayout(False)
+        Me.TP_RoR.ResumeLayout(False)
         Me.ResumeLayout(False)
 
     End Sub
@@ -144,4 +209,9 @@ Partial Class usrProcTrendRecipe
     Friend WithEvents ProcessLayout As Client.usrProcessLayout
     Friend WithEvents SC_Settings As System.Windows.Forms.SplitContainer
     Friend WithEvents RoasterSettings As Client.usrRoasterSettings
+    Friend WithEvents TC_Recipes As System.Windows.Forms.TabControl
+    Friend WithEvents TP_RoR As System.Windows.Forms.TabPage
+    Friend WithEvents RecipeEditor_by_RoR As Client.usrRecipeEditor_RoR
+    Friend WithEvents TP_Air As System.Windows.Forms.TabPage
+    Friend WithEvents TP_Bean As System.Windows.Forms.TabPage
 End Class

@@ -1,18 +1,9 @@
 ''' <summary>
-''' The operator screen: the trend above, the process layout and the roaster panel below. It hands
-''' the foreground device's resource, id and online state to the panels.
+''' The operator screen: the trend above, the process layout, the roaster panel and the recipe
+''' editors (one tab per kind) below. It hands the foreground device's resource, id and online state
+''' to the panels.
 ''' </summary>
 Public Class usrProcTrendRecipe
-
-    ''' <summary>
-    ''' The RoR recipe editor. For now it only holds the recipe whose times the roaster panel shows
-    ''' and whose actions it opens.
-    ''' </summary>
-    Public Class clsRecipeEditor_by_RoR
-        Public CurrentRecipe As New clsRecipe_by_RoR(RecipePath)
-    End Class
-
-    Public RecipeEditor_by_RoR As New clsRecipeEditor_by_RoR
 
     Public Sub New()
         InitializeComponent()
@@ -21,6 +12,7 @@ Public Class usrProcTrendRecipe
         TrendMod.Y_Max = Axis_Y_Max_a
         TrendMod.TimeNavigationEnable = True
         ProcessLayout.Enable_Editmode = True
+        RecipeEditor_by_RoR.Trend = TrendMod
     End Sub
 
     Public Property OpcResource() As String
@@ -30,6 +22,7 @@ Public Class usrProcTrendRecipe
         Set(ByVal value As String)
             ProcessLayout.OpcResource = value
             RoasterSettings.OpcResource = value
+            RecipeEditor_by_RoR.OpcResource = value
         End Set
     End Property
 
@@ -49,6 +42,7 @@ Public Class usrProcTrendRecipe
         End Get
         Set(ByVal value As Integer)
             TrendMod.Device_ID = value
+            RecipeEditor_by_RoR.Device_ID = value
         End Set
     End Property
 
