@@ -183,6 +183,7 @@ Public Class ClientRecipeRoRTests
                        Assert.Contains(event_id_RECIPE_ACTION_EXECUTED, RecipeEvents())
                        Live.PB_Ok.PerformClick()
                        Assert.False(Live.Visible)
+                       Live.Dispose()
                    End Sub)
     End Sub
 
