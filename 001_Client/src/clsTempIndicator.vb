@@ -9,7 +9,7 @@ Public Class clsTempIndicator
     Public ShowPrefix As Boolean
     Public RelLocation As PointF        'location of the indicator expressed in terms of % (0-1) with respect to the whole image
     Private Location As Point           'the absolute location that this indicator displays at
-    Private Type As IndicatorType       'this will determine how the indicator is displayed when drawn
+    Private Type As IndicatorType = IndicatorType.Type1 'this will determine how the indicator is displayed when drawn
     Private MySize As SizeF             'cached size of the printed element
     Private DragOffset_X As Integer         'offset position from where we initially grabbed the object
     Private DragOffset_Y As Integer
