@@ -25,6 +25,10 @@ Partial Class frmMain
         Me.components = New System.ComponentModel.Container()
         Me.MainMenu1 = New System.Windows.Forms.MainMenu(Me.components)
         Me.MenuItem_File = New System.Windows.Forms.MenuItem()
+        Me.MenuItem_Export = New System.Windows.Forms.MenuItem()
+        Me.MenuItem_PageSetup = New System.Windows.Forms.MenuItem()
+        Me.MenuItem_PrintPreview = New System.Windows.Forms.MenuItem()
+        Me.MenuItem_Print = New System.Windows.Forms.MenuItem()
         Me.MenuItem_Exit = New System.Windows.Forms.MenuItem()
         Me.MenuItem_Help = New System.Windows.Forms.MenuItem()
         Me.MenuItem_Diagnostics = New System.Windows.Forms.MenuItem()
@@ -42,12 +46,32 @@ Partial Class frmMain
         'MenuItem_File
         '
         Me.MenuItem_File.Index = 0
-        Me.MenuItem_File.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItem_Exit})
+        Me.MenuItem_File.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItem_Export, Me.MenuItem_PageSetup, Me.MenuItem_PrintPreview, Me.MenuItem_Print, Me.MenuItem_Exit})
         Me.MenuItem_File.Text = "&File"
+        '
+        'MenuItem_Export
+        '
+        Me.MenuItem_Export.Index = 0
+        Me.MenuItem_Export.Text = "&Export CSV..."
+        '
+        'MenuItem_PageSetup
+        '
+        Me.MenuItem_PageSetup.Index = 1
+        Me.MenuItem_PageSetup.Text = "Page set&up..."
+        '
+        'MenuItem_PrintPreview
+        '
+        Me.MenuItem_PrintPreview.Index = 2
+        Me.MenuItem_PrintPreview.Text = "Print pre&view..."
+        '
+        'MenuItem_Print
+        '
+        Me.MenuItem_Print.Index = 3
+        Me.MenuItem_Print.Text = "&Print..."
         '
         'MenuItem_Exit
         '
-        Me.MenuItem_Exit.Index = 0
+        Me.MenuItem_Exit.Index = 4
         Me.MenuItem_Exit.Text = "E&xit"
         '
         'MenuItem_Help
@@ -101,6 +125,10 @@ Partial Class frmMain
     End Sub
     Friend WithEvents MainMenu1 As System.Windows.Forms.MainMenu
     Friend WithEvents MenuItem_File As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem_Export As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem_PageSetup As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem_PrintPreview As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem_Print As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem_Exit As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem_Help As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem_Diagnostics As System.Windows.Forms.MenuItem

@@ -88,6 +88,23 @@ Public Class frmMain
         frmTEST.Show()
     End Sub
 
+    ' The trend's export and print jobs, on the trend of the foreground roaster.
+    Private Sub MenuItem_Export_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_Export.Click
+        ProcTrendRecipe.TrendMod.CSV_Export()
+    End Sub
+
+    Private Sub MenuItem_PageSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_PageSetup.Click
+        ProcTrendRecipe.TrendMod.PrintPageSetup()
+    End Sub
+
+    Private Sub MenuItem_PrintPreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_PrintPreview.Click
+        ProcTrendRecipe.TrendMod.PrintPreview()
+    End Sub
+
+    Private Sub MenuItem_Print_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_Print.Click
+        ProcTrendRecipe.TrendMod.PrintTrend()
+    End Sub
+
     Private Sub MenuItem_Exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_Exit.Click
         Me.Close()
     End Sub

@@ -53,7 +53,8 @@ Public Class usrProcTrendRecipe
     End Property
 
     Private Sub usrProcTrendRecipe_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        TrendMod.PenSelectionQuery = "SELECT id,trend_desc FROM trenddef ORDER BY id"
+        ' The pens the Server logs (trend types 2 to 4); the work-order pen is the trend's own.
+        TrendMod.PenSelectionQuery = "SELECT id,trend_desc FROM trenddef WHERE trend_type IN (2,3,4) ORDER BY id"
     End Sub
 
     Private Sub TrendMod_TimingModusChangeRequest() Handles TrendMod.TimingModusChangeRequest
