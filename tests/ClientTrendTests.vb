@@ -307,4 +307,177 @@ Public Class ClientTrendTests
         End Try
     End Sub
 
+    ''' <summary>A time on whole seconds, as the lists and the CSV file show it.</summary>
+    Private Shared Function Whole(ByVal T As Date) As Date
+        Return New Date(T.Ticks - T.Ticks Mod TimeSpan.TicksPerSecond)
+    End Function
+
+    ''' <summary>
+    ''' Zoom in and out halve and double the view (10 s to 24 h); a page or a tenth back or forward
+    ''' moves every pen's window into the history, forward no later than now; a dragged area is
+    ''' zoomed to and a right-button drag pans by its span; a session picked in frmSessionSelect is
+    ''' zoomed to with a second to spare on each side.
+    ''' </summary>
+    <Fact>
+    Public Sub Trend_ZoomAndPan_ToolbarMouseAndSession_Ranges()
+        Dim SessionEnd As Date = Whole(Now.AddMinutes(-10)), SessionStart As Date = SessionEnd.AddMinutes(-20)
+        NewDatabase("INSERT INTO sessions VALUES(1, 1, " & New clsSortableTime(SessionStart, "").ToString & ", " & New clsSortableTime(SessionEnd, "").ToString & ", 'Kenya');")
+        Dim Main As Client.frmMain = StartClient()
+        Dim Noted As New List(Of String)
+        Dim Answer As Timer = Answering(Noted, Function(Frm)
+                                                   Dim Dialog As frmSessionSelect = TryCast(Frm, frmSessionSelect)
+                                                   If Dialog Is Nothing Then Return False
+                                                   Dialog.ListView1.Items(0).Focused = True
+                                                   Dialog.ListView1.Items(0).Selected = True
+                                                   Dialog.Btn_OK.PerformClick()
+                                                   Return True
+                                               End Function)
+        Try
+            Dim Trend As usrTrendMod_Paneled = TrendOf(Main)
+            Dim Pens As List(Of clsTrendPen) = Trend.TrendCore.TrendPens.Cast(Of clsTrendPen).ToList
+            Dim P0 As clsTrendPen = Pens(0)
+            Assert.Equal(1.0, P0.View_NrHours)
+            Trend.ToolStripButton2.PerformClick()
+            Assert.All(Pens, Sub(P) Assert.Equal(0.5, P.View_NrHours))
+            Trend.ToolStripButton3.PerformClick()
+            Assert.Equal(1.0, P0.View_NrHours)
+            Dim EndBefore As Date = P0.Time_End
+            Trend.ToolStripButton4.PerformClick()
+            Assert.All(Pens, Sub(P) Assert.Equal({EndBefore.AddHours(-2), EndBefore.AddHours(-1)}, {P.Time_Start, P.Time_End}))
+            Assert.All(Pens, Sub(P) Assert.Equal(clsTrendPen.tTimingModus.Historical, P.TimingModus))
+            Trend.ToolStripButton6.PerformClick()
+            Assert.Equal(EndBefore.AddHours(-0.9), P0.Time_End)
+            Trend.ToolStripButton7.PerformClick()
+            Assert.InRange(P0.Time_End, Now.AddSeconds(-2), Now)
+            For N As Integer = 1 To 12
+                Trend.ToolStripButton2.PerformClick()
+            Next
+            Assert.Equal(1 / 360, P0.View_NrHours)
+            For N As Integer = 1 To 14
+                Trend.ToolStripButton3.PerformClick()
+            Next
+            Assert.Equal(24.0, P0.View_NrHours)
+
+            Dim PB As PictureBox = Trend.TrendCore.PB1
+            Dim At As Func(Of Integer, Date) = Function(X) P0.X_To_ExactTimeStamp(X, PB.Width - 90, 40)
+            Dim From As Date = At(100), Till As Date = At(300)
+            Mouse(PB, "Down", MouseButtons.Left, 300, 100)
+            Mouse(PB, "Move", MouseButtons.Left, 100, 100)
+            Mouse(PB, "Up", MouseButtons.Left, 100, 100)
+            Assert.Equal({From, Till}, {P0.Time_Start, P0.Time_End})
+            Dim Span As TimeSpan = At(300).Subtract(At(200))
+            Mouse(PB, "Down", MouseButtons.Right, 200, 100)
+            Mouse(PB, "Move", MouseButtons.Right, 300, 100)
+            Mouse(PB, "Up", MouseButtons.Right, 300, 100)
+            Assert.Equal(Till.Subtract(Span), P0.Time_End)
+
+            Trend.ToolStripButton13.PerformClick()
+            Assert.InRange(P0.Time_Start, SessionStart.AddSeconds(-1.01), SessionStart.AddSeconds(-0.99))
+            Assert.InRange(P0.Time_End, SessionEnd.AddSeconds(0.99), SessionEnd.AddSeconds(1.01))
+            Assert.Equal({"frmSessionSelect: Select session"}, Noted.Distinct)
+        Finally
+            Answer.Enabled = False
+            Main.Close()
+            Client.My.MyProject.Forms.frmSessionSelect.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The event list shows the roaster's events of the view, newest first; picking one puts the
+    ''' cursor on it, and the cursor shows the pens' values there; the relative time axis counts
+    ''' from the latest recipe start (play or record) and the cursor adds the time since it.
+    ''' </summary>
+    <Fact>
+    Public Sub Trend_EventsPicked_CursorValues_TimeAxisRelativeToTheLastRecipeStart()
+        Dim Base As Date = Whole(Now.AddSeconds(-70))
+        Dim Events As String = ""
+        For Each E As Tuple(Of Integer, Date) In {Tuple.Create(100, Base.AddHours(-2)), Tuple.Create(103, Base.AddSeconds(10)), Tuple.Create(105, Base.AddSeconds(40))}
+            Events &= "INSERT INTO eventlog (event_id,device_id,event_timestamp,event_param,signal_level) values(" & E.Item1 & ",1," & New clsSortableTime(E.Item2, "").ToString & ",'',0);"
+        Next
+        NewDatabase(TrendRows(1, Enumerable.Range(0, 30).Select(Function(N) Base.AddSeconds(2 * N)), Function(N) 150 + N) & Events)
+        Dim Main As Client.frmMain = StartClient()
+        Try
+            Dim Trend As usrTrendMod_Paneled = TrendOf(Main)
+            Dim Air As clsTrendPen = ChoosePen(Trend, 1)
+            Assert.Equal(30, Air.DataArray.Count)
+            For N As Integer = 1 To 5
+                Trend.ToolStripButton2.PerformClick()
+            Next
+            Trend.ToolStripButton7.PerformClick()
+            Trend.ToolStripButton10.PerformClick()
+            Dim List As ListView = Trend.TrModEventPanel.ListView1
+            Assert.True(PumpUntil(Function() List.Items.Count = 2))
+            Assert.Equal({"1st crack", "Recipe record start"}, List.Items.Cast(Of ListViewItem).Select(Function(I) I.SubItems(2).Text))
+            List.Items(0).Focused = True
+            List.Items(0).Selected = True
+            Trend.ToolStripButton9.PerformClick()
+            Dim Value As ListViewItem.ListViewSubItem = Trend.TrModPenPanel.LB_Pens.Items(0).SubItems(1)
+            Assert.True(PumpUntil(Function() Value.Text <> ""))
+            Assert.InRange(Trend.TrendCore.TrendCursor_Time, Base.AddSeconds(39.5), Base.AddSeconds(40.5))
+            Assert.Equal("170°C", Value.Text)
+
+            Trend.ToolStripButton12.PerformClick()
+            Assert.Equal("Δ m:s", Trend.ToolStripButton12.Text)
+            Assert.True(PumpUntil(Function() Trend.TrendCore.TimeAxisOffset = Base.AddSeconds(10)))
+            Assert.True(PumpUntil(Function() Trend.TrendCore.TrendCursor_Comment.EndsWith(vbCrLf & "Δ: " & clsRecipe_by_RoR.TypicalTimeSpanString(30))), Trend.TrendCore.TrendCursor_Comment)
+            Trend.ToolStripButton12.PerformClick()
+            Assert.Equal("Abs h:m:s", Trend.ToolStripButton12.Text)
+            Assert.True(PumpUntil(Function() Trend.TrendCore.TimeAxisOffset = New Date(0)))
+        Finally
+            Client.My.MySettings.Default.TimeAxisMode_Relative = False
+            Main.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' File > Export CSV: a header of date, time, work order and the chosen pens, then a row per
+    ''' point of the work-order pen with each pen's value there. File > Print preview opens the
+    ''' preview (without a printer here it renders no page), whose page shows the pens on the chart.
+    ''' </summary>
+    <Fact>
+    Public Sub ExportCsv_RowPerWorkOrderPoint_PrintPageDrawsThePens()
+        Dim Base As Date = Whole(Now.AddSeconds(-30))
+        Dim Times As IEnumerable(Of Date) = Enumerable.Range(0, 3).Select(Function(N) Base.AddSeconds(2 * N))
+        NewDatabase(TrendRows(8, Times, Function(N) 4711) & TrendRows(1, Times, Function(N) 150.5 + N) & TrendRows(2, Times, Function(N) 50.25))
+        Dim Csv As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".csv")
+        Dim Main As Client.frmMain = StartClient()
+        Dim Noted As New List(Of String)
+        Dim Answer As Timer = Answering(Noted, Function(Frm)
+                                                   If Frm.Text <> "Save As" Then Return False
+                                                   Frm.Controls.OfType(Of ComboBox).Single(Function(C) C.Text = "untitled.csv").Text = Csv
+                                                   Frm.Controls.OfType(Of Button).Single(Function(B) B.Text = "Save").PerformClick()
+                                                   Return True
+                                               End Function)
+        Try
+            Dim Trend As usrTrendMod_Paneled = TrendOf(Main)
+            ChoosePen(Trend, 1)
+            ChoosePen(Trend, 2)
+            Main.MenuItem_Export.PerformClick()
+            Dim D As String = Globalization.CultureInfo.CurrentCulture.TextInfo.ListSeparator
+            Dim Expected As New List(Of String) From {"Date" & D & "Time" & D & "WordOrderNr" & D & "Air temperature" & D & "Bean temperature" & D}
+            For N As Integer = 0 To 2
+                Expected.Add(Times(N).ToString("d") & D & Times(N).ToString("T") & D & "4711" & D & (150.5 + N).ToString("F1") & D & 50.25.ToString("F1") & D)
+            Next
+            Assert.Equal(Expected, File.ReadAllLines(Csv))
+            Main.MenuItem_PrintPreview.PerformClick()
+            Assert.Contains("PrintPreviewDialog: ", Noted)
+            Assert.Contains("MessageBoxForm: The trend data was exported.", Noted)
+
+            Trend.TrendCore.PanAndZoom(Times(2).AddSeconds(1), Times(0).AddSeconds(-1))
+            Using Page As New Bitmap(850, 1100), G As Graphics = Graphics.FromImage(Page)
+                G.Clear(Color.White)
+                Dim Args As New Printing.PrintPageEventArgs(G, New Rectangle(100, 100, 650, 900), New Rectangle(0, 0, 850, 1100), Nothing)
+                ServerHarness.CallPrivate(Trend, "PrintDocument1_PrintPage", Trend.PrintDocument1, Args)
+                Dim Red As Func(Of Integer, Integer, Integer, Integer, Integer) = Function(X0, Y0, X1, Y1) (From X In Enumerable.Range(X0, X1 - X0) From Y In Enumerable.Range(Y0, Y1 - Y0) Where Page.GetPixel(X, Y).R > 200 And Page.GetPixel(X, Y).G < 80 And Page.GetPixel(X, Y).B < 80).Count
+                Assert.True(Red(100, 100, 600, 400) > 20, "the bean pen on the chart")
+                Assert.True(Red(100, 450, 120, 480) > 20, "its swatch in the legend")
+                Assert.False(Args.HasMorePages)
+            End Using
+        Finally
+            Answer.Enabled = False
+            Main.Close()
+            File.Delete(Csv)
+        End Try
+    End Sub
+
 End Class
