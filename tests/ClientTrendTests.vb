@@ -11,7 +11,6 @@ Imports Xunit
 ''' </summary>
 Public Class ClientTrendTests
 
-    ''' <summary>Pumps the forms' timers until Done holds or Seconds have passed.</summary>
     Private Shared Function PumpUntil(ByVal Done As Func(Of Boolean), Optional ByVal Seconds As Double = 10) As Boolean
         Dim Until As Date = Now.AddSeconds(Seconds)
         Do Until Done()
@@ -22,7 +21,7 @@ Public Class ClientTrendTests
         Return True
     End Function
 
-    ''' <summary>A free port for the Server's and the Client's settings.</summary>
+    ''' <summary>A free port, in the Client's settings.</summary>
     Private Shared Function FreePort() As String
         Dim Free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         Free.Start()
@@ -89,7 +88,6 @@ Public Class ClientTrendTests
         Return CType(Parent.Controls.Find(Name, True).Single, T)
     End Function
 
-    ''' <summary>A mouse event on a control, raised as Windows Forms raises it.</summary>
     Private Shared Sub Mouse(ByVal Target As Control, ByVal Kind As String, ByVal Button As MouseButtons, ByVal X As Integer, ByVal Y As Integer)
         GetType(Control).GetMethod("OnMouse" & Kind, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Target, {New MouseEventArgs(Button, 1, X, Y, 0)})
     End Sub
@@ -114,6 +112,10 @@ Public Class ClientTrendTests
 
     Private Shared Function TrendOf(ByVal Main As Client.frmMain) As usrTrendMod_Paneled
         Return Find(Of usrTrendMod_Paneled)(Main, "TrendMod")
+    End Function
+
+    Private Shared Function Ids(ByVal Labels As ArrayList) As IEnumerable(Of Integer)
+        Return Labels.Cast(Of clsTempIndicator).Select(Function(L) L.Measurement_ID)
     End Function
 
     ''' <summary>Opens the pen list and checks the pen of trenddef ID; its pen.</summary>
@@ -145,7 +147,7 @@ Public Class ClientTrendTests
             Dim Layout As usrProcessLayout = Find(Of usrProcessLayout)(Main, "ProcessLayout")
             Dim Labels As ArrayList = ServerHarness.GetPrivate(Layout, "colTempLabels")
             Dim Power As clsTempIndicator = Labels(0)
-            Assert.Equal({4, 5, 6}, Labels.Cast(Of clsTempIndicator).Select(Function(L) L.Measurement_ID))
+            Assert.Equal({4, 5, 6}, Ids(Labels))
             Assert.True(PumpUntil(Function() Regex.IsMatch(If(Power.IndicatorText, ""), "^Power\r\n[0-9]+ %$")), Power.IndicatorText)
             Assert.Matches("^Drum pressure\r\n-?[0-9]+ Pa$", CType(Labels(2), clsTempIndicator).IndicatorText)
             Dim Drawn As SizeF = ServerHarness.GetPrivate(Power, "MySize")
@@ -174,7 +176,7 @@ Public Class ClientTrendTests
                                             End Function)
             Layout.Context_Labels.PerformClick()
             Labels = ServerHarness.GetPrivate(Layout, "colTempLabels")
-            Assert.Equal({4, 6, 1}, Labels.Cast(Of clsTempIndicator).Select(Function(L) L.Measurement_ID))
+            Assert.Equal({4, 6, 1}, Ids(Labels))
             Layout.Context_EditModus.PerformClick()
             Dim Air As clsTempIndicator = Labels(2)
             Assert.True(PumpUntil(Function() Regex.IsMatch(If(Air.IndicatorText, ""), "^Air temperature\r\n[0-9]+°C$")), Air.IndicatorText)
@@ -190,7 +192,7 @@ Public Class ClientTrendTests
             Main = StartClient()
             Layout = Find(Of usrProcessLayout)(Main, "ProcessLayout")
             Labels = ServerHarness.GetPrivate(Layout, "colTempLabels")
-            Assert.Equal({4, 6, 1}, Labels.Cast(Of clsTempIndicator).Select(Function(L) L.Measurement_ID))
+            Assert.Equal({4, 6, 1}, Ids(Labels))
             Dim Again As Point = ServerHarness.GetPrivate(Labels(0), "Location")
             Assert.InRange(Again.X, Dropped.X - 1, Dropped.X + 1)
             Assert.InRange(Again.Y, Dropped.Y - 1, Dropped.Y + 1)
@@ -307,7 +309,6 @@ Public Class ClientTrendTests
         End Try
     End Sub
 
-    ''' <summary>A time on whole seconds, as the lists and the CSV file show it.</summary>
     Private Shared Function Whole(ByVal T As Date) As Date
         Return New Date(T.Ticks - T.Ticks Mod TimeSpan.TicksPerSecond)
     End Function
