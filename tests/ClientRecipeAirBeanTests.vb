@@ -40,7 +40,11 @@ Public Class ClientRecipeAirBeanTests
     ''' editor on the screen's right-hand half. The editor is made first, as the screen's own
     ''' controls are, so that its jobs are listed before the realtime client starts.
     ''' </summary>
+    Private Shared Dialogs As New List(Of String), Answer As Windows.Forms.Timer
+
     Private Shared Function StartWithEditor(ByVal Editor As Func(Of Control), ByRef Srv As Server.frmMain, ByRef Main As Client.frmMain) As Control
+        Dialogs.Clear()
+        Answer = AnswerMessageBoxes(Dialogs)
         ServerHarness.ConfigureRoasters({LogServices.Common.tCpuType.S7_1200})
         Dim Free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         Free.Start()
@@ -60,11 +64,12 @@ Public Class ClientRecipeAirBeanTests
         Screen.SC_Settings.SplitterDistance = 10
         E.Dock = DockStyle.Fill
         Screen.SC_Settings.Panel2.Controls.Add(E)
-        Assert.True(WaitFor(Function() Screen.Device_is_Online), "online")
+        Assert.True(WaitFor(Function() Screen.Device_is_Online))
         Return E
     End Function
 
     Private Shared Sub StopAll(ByVal Srv As Server.frmMain, ByVal Main As Client.frmMain)
+        Answer.Dispose()
         If Main IsNot Nothing Then Main.Close() : Main.Dispose()
         If Srv IsNot Nothing Then ServerHarness.Stop_(Srv)
         DeleteSetting("MeltavikLogClientV5", "Settings", "RealtimeServerPort")
@@ -83,13 +88,13 @@ Public Class ClientRecipeAirBeanTests
             Ed.Tmr_1s.Interval = 250
             Server.frmMain.DLL_TAGS(0, 58).NewValue = "150"
             Server.frmMain.DLL_TAGS(0, 62).NewValue = "50"
-            Assert.True(WaitFor(Function() Tag(58) = "150"), "t58 " & Tag(58))
+            Assert.True(WaitFor(Function() Tag(58) = "150"))
             WaitFor(Function() False, 1)
             Ed.TB_Name.Text = "AirJob"
             Ed.BT_Rec.PerformClick()
             WaitFor(Function() False, 1.5)
             Server.frmMain.DLL_TAGS(0, 58).NewValue = "170"
-            Assert.True(WaitFor(Function() Ed.CurrentRecipe.RecipeLines.Count = 3), "lines " & Ed.CurrentRecipe.RecipeLines.Count & " t58=" & Tag(58) & " state " & Ed.CurrentRecipe.CurrentState.ToString)
+            Assert.True(WaitFor(Function() Ed.CurrentRecipe.RecipeLines.Count = 3))
             WaitFor(Function() False, 2)
             Ed.BT_Stop.PerformClick()
             Assert.True(File.Exists(Path.Combine(RecipePath, "AirJob.RC3")))
@@ -106,17 +111,84 @@ Public Class ClientRecipeAirBeanTests
             ' Loading sets the roaster to the first line; then the operator changes the temperature.
             WaitFor(Function() False, 1)
             Server.frmMain.DLL_TAGS(0, 58).NewValue = "100"
-            Assert.True(WaitFor(Function() Tag(58) = "100"), "t100 " & Tag(58))
+            Assert.True(WaitFor(Function() Tag(58) = "100"))
             Dim Seen As New List(Of String)
             Ed.BT_Play.PerformClick()
             Assert.True(WaitFor(Function()
                                     If Seen.Count = 0 OrElse Seen.Last <> Tag(58) Then Seen.Add(Tag(58))
                                     Return Ed.CurrentRecipe.CurrentState = clsRecipe_by_air.STATES.STOPPED And Seen.Count >= 3
-                                End Function), "play " & String.Join(",", Seen) & " " & Ed.CurrentRecipe.CurrentState.ToString)
+                                End Function))
             ' The first line's setpoints at the start, the next line's later, and at the finish
             ' the first line's again.
             Assert.Equal({"100", "150", "170"}, Seen.Take(3))
-            Assert.True(WaitFor(Function() Tag(58) = "150"), "end " & Tag(58))
+            Assert.True(WaitFor(Function() Tag(58) = "150"))
+            Assert.Empty(Dialogs)
+        Finally
+            StopAll(Srv, Main)
+        End Try
+    End Sub
+
+    Private Shared Function Center(ByVal P As clsRecipe_by_bean.CurvePoint) As Point
+        Return New Point(P.ImagePosition.X + P.ImagePosition.Width \ 2, P.ImagePosition.Y + P.ImagePosition.Height \ 2)
+    End Function
+
+    ''' <summary>The mouse on the curve's picture box, as Windows Forms raises it.</summary>
+    Private Shared Sub Mouse(ByVal PB As PictureBox, ByVal Button As MouseButtons, ByVal Down As Point, ByVal Up As Point)
+        ServerHarness.CallPrivate(PB, "OnMouseDown", New MouseEventArgs(Button, 1, Down.X, Down.Y, 0))
+        ServerHarness.CallPrivate(PB, "OnMouseMove", New MouseEventArgs(Button, 0, Up.X, Up.Y, 0))
+        ServerHarness.CallPrivate(PB, "OnMouseUp", New MouseEventArgs(Button, 1, Up.X, Up.Y, 0))
+        PB.Refresh()
+    End Sub
+
+    <Fact>
+    Public Sub BeanEditor_PointsMovedAndAdded_SavedLoaded_PlayWritesTheInterpolatedSetpoint()
+        Dim Srv As Server.frmMain = Nothing, Main As Client.frmMain = Nothing
+        Try
+            Dim Ed As usrRecipeEditor_Bean = StartWithEditor(Function() New usrRecipeEditor_Bean, Srv, Main)
+            Dim Points As Func(Of List(Of clsRecipe_by_bean.CurvePoint)) = Function() Ed.CurrentRecipe.CurvePoints.Cast(Of clsRecipe_by_bean.CurvePoint).ToList
+            ' Stopped, the roaster gets the first point's temperature.
+            Assert.True(WaitFor(Function() Tag(58) = "30"))
+            Ed.PB_Curve.Refresh()
+            ' The point at (0.6, 70) dragged 20 px up.
+            Dim P As clsRecipe_by_bean.CurvePoint = Points()(2)
+            Mouse(Ed.PB_Curve, MouseButtons.Left, Center(P), Center(P) - New Size(0, 20))
+            Assert.InRange(P.Temperature, 70 + 19 * clsRecipe_by_bean.CurvePoint.PixelTo_Y, 70 + 21 * clsRecipe_by_bean.CurvePoint.PixelTo_Y)
+            ' A click on the curve between the first two points adds one there; the right button
+            ' makes it a buzzer point.
+            Dim At As New Point((Center(Points()(0)).X + Center(Points()(1)).X) \ 2, Center(Points()(0)).Y)
+            Mouse(Ed.PB_Curve, MouseButtons.Left, At, At)
+            Assert.Equal(5, Points.Invoke.Count)
+            Assert.InRange(Points()(1).X_Position, 0.14!, 0.16!)
+            Assert.Equal(30.0!, Points()(1).Temperature)
+            Mouse(Ed.PB_Curve, MouseButtons.Right, At, At)
+            Assert.True(Points()(1).attrib_BuzzerPoint)
+
+            Ed.CurrentRecipe.X_axis_Max = 4
+            Ed.TB_Name.Text = "BeanJob"
+            Ed.BT_Save.PerformClick()
+            Assert.True(File.Exists(Path.Combine(RecipePath, "BeanJob.RC2")))
+            Dim Saved = Points.Invoke.Select(Function(C) Tuple.Create(Math.Round(C.X_Position, 3), Math.Round(C.Temperature, 3), C.attrib_BuzzerPoint)).ToList
+            Ed.BT_New.PerformClick()
+            Assert.Equal(4, Points.Invoke.Count)
+            Ed.CB_Recipes.SelectedItem = "BeanJob"
+            Ed.BT_Load.PerformClick()
+            Assert.Equal(4.0!, Ed.CurrentRecipe.X_axis_Max)
+            Assert.Equal(Saved, Points.Invoke.Select(Function(C) Tuple.Create(Math.Round(C.X_Position, 3), Math.Round(C.Temperature, 3), C.attrib_BuzzerPoint)))
+
+            Dim Buzzers As Integer
+            AddHandler Ed.CurrentRecipe.BuzzerRequested, Sub() Buzzers += 1
+            Dim Seen As New List(Of Integer)
+            Ed.BT_Play.PerformClick()
+            Assert.True(WaitFor(Function()
+                                    Seen.Add(CInt(Tag(58)))
+                                    Return Ed.CurrentRecipe.CurrentState = clsRecipe_by_bean.STATES.STOPPED
+                                End Function))
+            ' Up to the dragged point, down towards the end point, then the start point's again.
+            Assert.InRange(Seen.Max, 72, CInt(Saved(3).Item2) + 1)
+            Assert.True(Seen.IndexOf(Seen.Max) < Seen.LastIndexOf(Seen.Min))
+            Assert.Equal(2, Buzzers)
+            Assert.True(WaitFor(Function() Tag(58) = "30"))
+            Assert.Empty(Dialogs)
         Finally
             StopAll(Srv, Main)
         End Try

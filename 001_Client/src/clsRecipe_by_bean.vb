@@ -17,7 +17,7 @@ Public Class clsRecipe_by_bean
 
     Private m_CurrentState As STATES
 
-    Private m_Play_StartTime As DateTime
+    Private m_Play_StartTime As DateTime = #1/1/1980#
     Public Progress As Single
 
     Public Y_NrOfTicks As Integer = 5 '<--- Number of ticks for Y-Axis
@@ -362,6 +362,7 @@ Public Class clsRecipe_by_bean
                     RaiseEvent BuzzerRequested()
                 End If
             Else '<--- If recipe has reached 100%
+                If CheckBuzzerAttribute(1.0) Then RaiseEvent BuzzerRequested()
                 RaiseEvent RecipeFinished()
                 ResetRecipe()
             End If
@@ -404,8 +405,6 @@ Public Class clsRecipe_by_bean
             ' Recipes still named DEFAULT_NAME are never written.
             If RecipeName <> DEFAULT_NAME Then
                 Dim Filename As String = m_DefaultPath & "\" & RecipeName & DEFAULT_EXTENSION
-                Dim Info As System.IO.FileInfo
-                Info = My.Computer.FileSystem.GetFileInfo(GlobalsCommon.ServerApp)
                 Dim FNum As Integer
                 FNum = FreeFile()
                 FileOpen(FNum, Filename, OpenMode.Output)
