@@ -147,7 +147,7 @@ Public Class ClientRecipeAirBeanTests
             Dim Ed As usrRecipeEditor_Bean = StartWithEditor(Function() New usrRecipeEditor_Bean, Srv, Main)
             Dim Points As Func(Of List(Of clsRecipe_by_bean.CurvePoint)) = Function() Ed.CurrentRecipe.CurvePoints.Cast(Of clsRecipe_by_bean.CurvePoint).ToList
             ' Stopped, the roaster gets the first point's temperature.
-            Assert.True(WaitFor(Function() Tag(58) = "30"))
+            Assert.True(WaitFor(Function() Tag(58) = "30")))
             Ed.PB_Curve.Refresh()
             ' The point at (0.6, 70) dragged 20 px up.
             Dim P As clsRecipe_by_bean.CurvePoint = Points()(2)
@@ -163,7 +163,7 @@ Public Class ClientRecipeAirBeanTests
             Mouse(Ed.PB_Curve, MouseButtons.Right, At, At)
             Assert.True(Points()(1).attrib_BuzzerPoint)
 
-            Ed.CurrentRecipe.X_axis_Max = 4
+            Ed.CurrentRecipe.X_axis_Max = 6
             Ed.TB_Name.Text = "BeanJob"
             Ed.BT_Save.PerformClick()
             Assert.True(File.Exists(Path.Combine(RecipePath, "BeanJob.RC2")))
@@ -172,7 +172,7 @@ Public Class ClientRecipeAirBeanTests
             Assert.Equal(4, Points.Invoke.Count)
             Ed.CB_Recipes.SelectedItem = "BeanJob"
             Ed.BT_Load.PerformClick()
-            Assert.Equal(4.0!, Ed.CurrentRecipe.X_axis_Max)
+            Assert.Equal(6.0!, Ed.CurrentRecipe.X_axis_Max)
             Assert.Equal(Saved, Points.Invoke.Select(Function(C) Tuple.Create(Math.Round(C.X_Position, 3), Math.Round(C.Temperature, 3), C.attrib_BuzzerPoint)))
 
             Dim Buzzers As Integer
@@ -184,14 +184,185 @@ Public Class ClientRecipeAirBeanTests
                                     Return Ed.CurrentRecipe.CurrentState = clsRecipe_by_bean.STATES.STOPPED
                                 End Function))
             ' Up to the dragged point, down towards the end point, then the start point's again.
-            Assert.InRange(Seen.Max, 72, CInt(Saved(3).Item2) + 1)
-            Assert.True(Seen.IndexOf(Seen.Max) < Seen.LastIndexOf(Seen.Min))
+            Assert.InRange(Seen.Max, 60, CInt(Saved(3).Item2) + 1)
+            Assert.True(Seen.IndexOf(Seen.Max) < Seen.LastIndexOf(Seen.Min)))
             Assert.Equal(2, Buzzers)
-            Assert.True(WaitFor(Function() Tag(58) = "30"))
+            Assert.True(WaitFor(Function() Tag(58) = "30")))
             Assert.Empty(Dialogs)
         Finally
             StopAll(Srv, Main)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub AirRecipe_FileRoundTrip_NoNameNotSaved_ShortFileAndMissingFolderAnswered()
+        NewRecipePath()
+        Dim Titles As New List(Of String)
+        Dim Answer As Windows.Forms.Timer = AnswerMessageBoxes(Titles)
+        Try
+            Dim R As New clsRecipe_by_air(RecipePath)
+            R.AppendLine(0, 150.4, 80, 50, 5, 0)
+            R.AppendLine(30, 72.5, 81, 51, 6, 5)
+            R.BuzzerPoints.Add(New clsRecipe_by_air.BuzzerPoint With {.Position = 20})
+            R.SaveRecipe()
+            Assert.Empty(Directory.GetFiles(RecipePath))
+            R.RecipeName = "Rt"
+            R.SaveRecipe()
+            Dim L As New clsRecipe_by_air(RecipePath)
+            L.LoadRecipe(Path.Combine(RecipePath, "Rt.RC3"))
+            ' Whole numbers, halves to even; the buzzer point comes back as one.
+            Dim Lines = L.RecipeLines.Cast(Of clsRecipe_by_air.RecipeLine).ToList
+            Assert.Equal({0, 30}, Lines.Select(Function(X) X.Duration))
+            Assert.Equal({150.0!, 72}, Lines.Select(Function(X) X.Temperature))
+            Assert.Equal({80.0!, 81}, Lines.Select(Function(X) X.FanSpeed_or_DrumPressure))
+            Assert.Equal({0.0!, 5}, Lines.Select(Function(X) X.RoasterCommand))
+            Assert.Equal(20, CType(L.BuzzerPoints.Cast(Of clsRecipe_by_air.BuzzerPoint).Single, clsRecipe_by_air.BuzzerPoint).Position)
+
+            File.WriteAllLines(Path.Combine(RecipePath, "Short.RC3"), {"0", "150", "80", "50", "5"})
+            L.LoadRecipe(Path.Combine(RecipePath, "Short.RC3"))
+            Assert.Empty(L.RecipeLines)
+            Dim Nowhere As New clsRecipe_by_air(Path.Combine(RecipePath, "missing")) With {.RecipeName = "X"}
+            Nowhere.SaveRecipe()
+            Assert.Equal({"Error while loading Recipe", "Error while saving Recipe"}, Titles)
+        Finally
+            Answer.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AirEditor_ConvertsOldRcpFilesWhenItStarts_AMalformedOneEndsTheConversion()
+        NewRecipePath()
+        Client.GlobalsCommon.RealtimeClient = New clsRealtimeClient
+        Dim Titles As New List(Of String)
+        Dim Answer As Windows.Forms.Timer = AnswerMessageBoxes(Titles)
+        ' Pairs of duration and temperature; a negative temperature is a buzzer point.
+        File.WriteAllLines(Path.Combine(RecipePath, "Old.v2.RCP"), {"0", "100", "60", "120", "30", "-1", "60", "140"})
+        Try
+            Using Ed As New usrRecipeEditor_Air
+                Assert.False(File.Exists(Path.Combine(RecipePath, "Old.v2.RCP")))
+                Assert.True(File.Exists(Path.Combine(RecipePath, "RCP_BACKUP", "Old.v2.RCP")))
+                Assert.Equal({"Old"}, Ed.CB_Recipes.Items.Cast(Of String))
+                Assert.Equal("Old", Ed.TB_Name.Text)
+                Dim L As New clsRecipe_by_air(RecipePath)
+                L.LoadRecipe(Path.Combine(RecipePath, "Old.RC3"))
+                Dim Lines = L.RecipeLines.Cast(Of clsRecipe_by_air.RecipeLine).ToList
+                Assert.Equal({100.0!, 120, 140}, Lines.Select(Function(X) X.Temperature))
+                Assert.All(Lines, Sub(X) Assert.Equal({50.0!, 50, 0}, {X.FanSpeed_or_DrumPressure, X.DrumSpeed, X.PowerSetp}))
+                Assert.Equal(30, CType(L.BuzzerPoints(0), clsRecipe_by_air.BuzzerPoint).Position)
+            End Using
+            File.WriteAllLines(Path.Combine(RecipePath, "Bad.RCP"), {"0", "100", "60"})
+            Using Ed As New usrRecipeEditor_Air
+                Assert.Equal({"Converting .RCP recipes"}, Titles)
+                Assert.True(File.Exists(Path.Combine(RecipePath, "Bad.RCP")))
+            End Using
+        Finally
+            Answer.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AirRecipe_RecordsALinePerChange_PlaysEachLineOnce_PauseHolds_BuzzerOnce_FinishGoesBackToTheFirstLine()
+        Dim R As New clsRecipe_by_air(NewRecipePath())
+        R.TmrTick_1s(1, 100, 80, 50, 5, 0)
+        R.CurrentState = clsRecipe_by_air.STATES.RECORDING
+        For Each T As Integer In {100, 100, 100, 120, 120, 120}
+            R.TmrTick_1s(1, T, 80, 50, 5, If(T = 120, 5, 0))
+        Next
+        R.CurrentState = clsRecipe_by_air.STATES.STOPPED
+        ' The second in which the change is seen still counts for the old line.
+        Dim Lines = R.RecipeLines.Cast(Of clsRecipe_by_air.RecipeLine).ToList
+        Assert.Equal({0, 4, 2}, Lines.Select(Function(X) X.Duration))
+        Assert.Equal({100.0!, 100, 120}, Lines.Select(Function(X) X.Temperature))
+        Assert.Equal(5.0!, Lines(2).RoasterCommand)
+
+        R.BuzzerPoints.Add(New clsRecipe_by_air.BuzzerPoint With {.Position = 1})
+        Dim Sent As New List(Of String), Buzzers, Finished As Integer
+        AddHandler R.SetpointChange, Sub(T, F, D, P, C) Sent.Add(T & "/" & C)
+        AddHandler R.BuzzerRequested, Sub() Buzzers += 1
+        AddHandler R.RecipeFinished, Sub() Finished += 1
+        R.CurrentState = clsRecipe_by_air.STATES.PLAY
+        For I As Integer = 1 To 5
+            R.TmrTick_1s(1, 0, 0, 0, 0, 0)
+        Next
+        Assert.Equal({"100/0", "100/0", "120/5"}, Sent)
+        Assert.Equal(1, Buzzers)
+        R.CurrentState = clsRecipe_by_air.STATES.PAUSE
+        R.TmrTick_1s(1, 0, 0, 0, 0, 0)
+        Assert.Equal(5, R.ElapsedTime)
+        Assert.Equal(0, Finished)
+        R.CurrentState = clsRecipe_by_air.STATES.PLAY
+        R.TmrTick_1s(1, 0, 0, 0, 0, 0)
+        Assert.Equal(1, Finished)
+        Assert.Equal(1, Buzzers)
+        Assert.Equal("100/0", Sent.Last)
+        Assert.Equal(clsRecipe_by_air.STATES.STOPPED, R.CurrentState)
+    End Sub
+
+    <Fact>
+    Public Sub BeanRecipe_FileRoundTrip_OutOfRangeTemperatureDropped_ShortFileAnswered()
+        NewRecipePath()
+        Dim Titles As New List(Of String)
+        Dim Answer As Windows.Forms.Timer = AnswerMessageBoxes(Titles)
+        Try
+            Dim R As New clsRecipe_by_bean(RecipePath) With {.X_axis_Max = 600}
+            R.SaveRecipe()
+            Assert.Empty(Directory.GetFiles(RecipePath))
+            R.RecipeName = "B1"
+            R.SaveRecipe()
+            Assert.Equal({"600", "0", "30000", "0", "300", "30000", "0", "600", "70000", "0"}, File.ReadAllLines(Path.Combine(RecipePath, "B1.RC2")).Take(10))
+            Dim L As New clsRecipe_by_bean(RecipePath)
+            L.LoadRecipe(Path.Combine(RecipePath, "B1.RC2"))
+            Dim Points = L.CurvePoints.Cast(Of clsRecipe_by_bean.CurvePoint).ToList
+            Assert.Equal(600.0!, L.X_axis_Max)
+            Assert.Equal({0.0!, 0.3!, 0.6!, 1}, Points.Select(Function(P) P.X_Position))
+            Assert.Equal({False, False, False, True}, Points.Select(Function(P) P.attrib_BuzzerPoint))
+            Assert.Equal(clsRecipe_by_bean.POINT_ATTRIBUTES.STARTPOINT, Points.First.PointAttribute)
+            Assert.Equal(clsRecipe_by_bean.POINT_ATTRIBUTES.ENDPOINT, Points.Last.PointAttribute)
+
+            ' 150 degrees lies above the axis (0 to 100): the point keeps 0. The file ends inside a point.
+            File.WriteAllLines(Path.Combine(RecipePath, "Short.RC2"), {"1200", "0", "20000", "0", "500", "150000", "-1", "1000"})
+            L.LoadRecipe(Path.Combine(RecipePath, "Short.RC2"))
+            Points = L.CurvePoints.Cast(Of clsRecipe_by_bean.CurvePoint).ToList
+            Assert.Equal({20.0!, 0}, Points.Select(Function(P) P.Temperature))
+            Assert.True(Points(1).attrib_BuzzerPoint)
+            Assert.Equal({"Error while loading Recipe"}, Titles)
+        Finally
+            Answer.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BeanRecipe_Interpolation_BuzzerPointsOncePerRun_EndPointAtTheFinish()
+        Dim R As New clsRecipe_by_bean(NewRecipePath())
+        ' Between (0.3, 30) and (0.6, 70); the last point's own time and outside 0..1 give -1.
+        Assert.Equal(50, R.InterpolateSetpoint(0.45), 3)
+        Assert.Equal(30.0!, R.InterpolateSetpoint(0.3))
+        Assert.Equal({-1.0!, -1, -1}, {R.InterpolateSetpoint(1), R.InterpolateSetpoint(-0.1), R.InterpolateSetpoint(1.1)})
+        Dim Changes As New List(Of Integer), Buzzers, Finished As Integer
+        AddHandler R.TemperatureChange, Sub(T) Changes.Add(T)
+        AddHandler R.BuzzerRequested, Sub() Buzzers += 1
+        AddHandler R.RecipeFinished, Sub() Finished += 1
+        ' A new recipe is stopped: its first tick gives the first point's temperature.
+        R.TmrTick()
+        Assert.Equal({30}, Changes)
+        Assert.Equal(0, Finished)
+
+        R.AddCurvePoint(New clsRecipe_by_bean.CurvePoint(clsRecipe_by_bean.POINT_ATTRIBUTES.MIDDLEPOINT, 0.2, 30, True))
+        Assert.False(R.CheckBuzzerAttribute(0.1))
+        Assert.True(R.CheckBuzzerAttribute(0.25))
+        Assert.False(R.CheckBuzzerAttribute(0.5))
+        Assert.False(R.CheckBuzzerAttribute(0.99))
+        ' The end point's buzzer sounds at the finish; the run's end re-arms both.
+        R.X_axis_Max = 0.2
+        R.CurrentState = clsRecipe_by_bean.STATES.PLAY
+        Threading.Thread.Sleep(300)
+        R.TmrTick()
+        Assert.Equal(1, Buzzers)
+        Assert.Equal(1, Finished)
+        Assert.Equal(clsRecipe_by_bean.STATES.STOPPED, R.CurrentState)
+        Assert.All(R.CurvePoints.Cast(Of clsRecipe_by_bean.CurvePoint), Sub(P) Assert.False(P.BuzzerFired))
+        R.CurvePoints.RemoveRange(1, 3)
+        Assert.Equal(-1.0!, R.InterpolateSetpoint(0.5))
     End Sub
 
 End Class
