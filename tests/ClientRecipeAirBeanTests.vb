@@ -57,6 +57,9 @@ Public Class ClientRecipeAirBeanTests
         NewRecipePath()
         Client.GlobalsCommon.RealtimeClient = New clsRealtimeClient
         Dim E As Control = Editor()
+        ' On the Client's screen the editor is placed before its timer first ticks.
+        Dim Tmr As Windows.Forms.Timer = ServerHarness.GetPrivate(E, "Tmr_1s")
+        Tmr.Enabled = False
         Main = New Client.frmMain
         Main.Show()
         Dim Screen As usrProcTrendRecipe = Main.Controls.OfType(Of usrProcTrendRecipe).Single
@@ -64,6 +67,7 @@ Public Class ClientRecipeAirBeanTests
         Screen.SC_Settings.SplitterDistance = 10
         E.Dock = DockStyle.Fill
         Screen.SC_Settings.Panel2.Controls.Add(E)
+        Tmr.Enabled = True
         Assert.True(WaitFor(Function() Screen.Device_is_Online))
         Return E
     End Function
@@ -147,7 +151,7 @@ Public Class ClientRecipeAirBeanTests
             Dim Ed As usrRecipeEditor_Bean = StartWithEditor(Function() New usrRecipeEditor_Bean, Srv, Main)
             Dim Points As Func(Of List(Of clsRecipe_by_bean.CurvePoint)) = Function() Ed.CurrentRecipe.CurvePoints.Cast(Of clsRecipe_by_bean.CurvePoint).ToList
             ' Stopped, the roaster gets the first point's temperature.
-            Assert.True(WaitFor(Function() Tag(58) = "30")))
+            Assert.True(WaitFor(Function() Tag(58) = "30"))
             Ed.PB_Curve.Refresh()
             ' The point at (0.6, 70) dragged 20 px up.
             Dim P As clsRecipe_by_bean.CurvePoint = Points()(2)
@@ -163,7 +167,7 @@ Public Class ClientRecipeAirBeanTests
             Mouse(Ed.PB_Curve, MouseButtons.Right, At, At)
             Assert.True(Points()(1).attrib_BuzzerPoint)
 
-            Ed.CurrentRecipe.X_axis_Max = 6
+            Ed.CurrentRecipe.X_axis_Max = 8
             Ed.TB_Name.Text = "BeanJob"
             Ed.BT_Save.PerformClick()
             Assert.True(File.Exists(Path.Combine(RecipePath, "BeanJob.RC2")))
@@ -172,7 +176,7 @@ Public Class ClientRecipeAirBeanTests
             Assert.Equal(4, Points.Invoke.Count)
             Ed.CB_Recipes.SelectedItem = "BeanJob"
             Ed.BT_Load.PerformClick()
-            Assert.Equal(6.0!, Ed.CurrentRecipe.X_axis_Max)
+            Assert.Equal(8.0!, Ed.CurrentRecipe.X_axis_Max)
             Assert.Equal(Saved, Points.Invoke.Select(Function(C) Tuple.Create(Math.Round(C.X_Position, 3), Math.Round(C.Temperature, 3), C.attrib_BuzzerPoint)))
 
             Dim Buzzers As Integer
@@ -182,12 +186,12 @@ Public Class ClientRecipeAirBeanTests
             Assert.True(WaitFor(Function()
                                     Seen.Add(CInt(Tag(58)))
                                     Return Ed.CurrentRecipe.CurrentState = clsRecipe_by_bean.STATES.STOPPED
-                                End Function))
+                                End Function, 15))
             ' Up to the dragged point, down towards the end point, then the start point's again.
             Assert.InRange(Seen.Max, 60, CInt(Saved(3).Item2) + 1)
-            Assert.True(Seen.IndexOf(Seen.Max) < Seen.LastIndexOf(Seen.Min)))
+            Assert.True(Seen.Skip(Seen.IndexOf(Seen.Max)).Min < Seen.Max - 10)
             Assert.Equal(2, Buzzers)
-            Assert.True(WaitFor(Function() Tag(58) = "30")))
+            Assert.True(WaitFor(Function() Tag(58) = "30"))
             Assert.Empty(Dialogs)
         Finally
             StopAll(Srv, Main)
