@@ -39,8 +39,12 @@ Public Class usrRecipeEditor_Bean
         End While
     End Sub
 
+    ''' <summary>
+    ''' Stopped, the recipe gives the roaster its first point's temperature: only while the editor is
+    ''' shown, so that an editor out of sight leaves the roaster's setpoint alone.
+    ''' </summary>
     Private Sub Tmr_1s_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Tmr_1s.Tick
-        CurrentRecipe.TmrTick()
+        If Me.Visible Or CurrentRecipe.CurrentState = clsRecipe_by_bean.STATES.PLAY Then CurrentRecipe.TmrTick()
         PB_Curve.Invalidate()
     End Sub
 
