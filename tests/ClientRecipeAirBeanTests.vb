@@ -35,13 +35,13 @@ Public Class ClientRecipeAirBeanTests
         Return Answer
     End Function
 
+    Private Shared Dialogs As New List(Of String), Answer As Windows.Forms.Timer
+
     ''' <summary>
     ''' A Server in Simulation on a free port, and the Client's main window connected to it with the
     ''' editor on the screen's right-hand half. The editor is made first, as the screen's own
     ''' controls are, so that its jobs are listed before the realtime client starts.
     ''' </summary>
-    Private Shared Dialogs As New List(Of String), Answer As Windows.Forms.Timer
-
     Private Shared Function StartWithEditor(ByVal Editor As Func(Of Control), ByRef Srv As Server.frmMain, ByRef Main As Client.frmMain) As Control
         Dialogs.Clear()
         Answer = AnswerMessageBoxes(Dialogs)
@@ -78,6 +78,7 @@ Public Class ClientRecipeAirBeanTests
         If Srv IsNot Nothing Then ServerHarness.Stop_(Srv)
         DeleteSetting("MeltavikLogClientV5", "Settings", "RealtimeServerPort")
         DeleteSetting("MeltavikLogServerV5", "Settings", "RealtimeServerPort")
+        Directory.Delete(RecipePath, True)
     End Sub
 
     Private Shared Function Tag(ByVal Nr As Integer) As String
@@ -89,6 +90,7 @@ Public Class ClientRecipeAirBeanTests
         Dim Srv As Server.frmMain = Nothing, Main As Client.frmMain = Nothing
         Try
             Dim Ed As usrRecipeEditor_Air = StartWithEditor(Function() New usrRecipeEditor_Air, Srv, Main)
+            ' A recorded second every quarter of a second, for a short take.
             Ed.Tmr_1s.Interval = 250
             Server.frmMain.DLL_TAGS(0, 58).NewValue = "150"
             Server.frmMain.DLL_TAGS(0, 62).NewValue = "50"
@@ -122,8 +124,8 @@ Public Class ClientRecipeAirBeanTests
                                     If Seen.Count = 0 OrElse Seen.Last <> Tag(58) Then Seen.Add(Tag(58))
                                     Return Ed.CurrentRecipe.CurrentState = clsRecipe_by_air.STATES.STOPPED And Seen.Count >= 3
                                 End Function))
-            ' The first line's setpoints at the start, the next line's later, and at the finish
-            ' the first line's again.
+            ' The operator's 100 gives way to the recorded 150, then 170; at the finish the first
+            ' line's again.
             Assert.Equal({"100", "150", "170"}, Seen.Take(3))
             Assert.True(WaitFor(Function() Tag(58) = "150"))
             Assert.Empty(Dialogs)
@@ -167,6 +169,7 @@ Public Class ClientRecipeAirBeanTests
             Mouse(Ed.PB_Curve, MouseButtons.Right, At, At)
             Assert.True(Points()(1).attrib_BuzzerPoint)
 
+            ' The length is the recipe's own (the editor offers none): 8 s for the test.
             Ed.CurrentRecipe.X_axis_Max = 8
             Ed.TB_Name.Text = "BeanJob"
             Ed.BT_Save.PerformClick()
