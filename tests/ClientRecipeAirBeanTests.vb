@@ -42,7 +42,7 @@ Public Class ClientRecipeAirBeanTests
     ''' editor on the screen's right-hand half. The editor is made first, as the screen's own
     ''' controls are, so that its jobs are listed before the realtime client starts.
     ''' </summary>
-    Private Shared Function StartWithEditor(ByVal Editor As Func(Of Control), ByRef Srv As Server.frmMain, ByRef Main As Client.frmMain) As Control
+    Private Shared Function StartWithEditor(ByVal Editor As Func(Of usrProcTrendRecipe, Control), ByRef Srv As Server.frmMain, ByRef Main As Client.frmMain) As Control
         Dialogs.Clear()
         Answer = AnswerMessageBoxes(Dialogs)
         ServerHarness.ConfigureRoasters({LogServices.Common.tCpuType.S7_1200})
@@ -56,18 +56,11 @@ Public Class ClientRecipeAirBeanTests
         Srv.Mode_Simu.PerformClick()
         NewRecipePath()
         Client.GlobalsCommon.RealtimeClient = New clsRealtimeClient
-        Dim E As Control = Editor()
-        ' On the Client's screen the editor is placed before its timer first ticks.
-        Dim Tmr As Windows.Forms.Timer = ServerHarness.GetPrivate(E, "Tmr_1s")
-        Tmr.Enabled = False
         Main = New Client.frmMain
         Main.Show()
         Dim Screen As usrProcTrendRecipe = Main.Controls.OfType(Of usrProcTrendRecipe).Single
-        Screen.SC_Settings.Panel2Collapsed = False
-        Screen.SC_Settings.SplitterDistance = 10
-        E.Dock = DockStyle.Fill
-        Screen.SC_Settings.Panel2.Controls.Add(E)
-        Tmr.Enabled = True
+        Dim E As Control = Editor(Screen)
+        Screen.TC_Recipes.SelectedTab = E.Parent
         Assert.True(WaitFor(Function() Screen.Device_is_Online))
         Return E
     End Function
@@ -89,7 +82,7 @@ Public Class ClientRecipeAirBeanTests
     Public Sub AirEditor_RecordsTheSetpoints_SavesLoads_PlaysThemBack()
         Dim Srv As Server.frmMain = Nothing, Main As Client.frmMain = Nothing
         Try
-            Dim Ed As usrRecipeEditor_Air = StartWithEditor(Function() New usrRecipeEditor_Air, Srv, Main)
+            Dim Ed As usrRecipeEditor_Air = StartWithEditor(Function(S) S.RecipeEditor_Air, Srv, Main)
             ' A recorded second every quarter of a second, for a short take.
             Ed.Tmr_1s.Interval = 250
             Server.frmMain.DLL_TAGS(0, 58).NewValue = "150"
@@ -150,7 +143,7 @@ Public Class ClientRecipeAirBeanTests
     Public Sub BeanEditor_PointsMovedAndAdded_SavedLoaded_PlayWritesTheInterpolatedSetpoint()
         Dim Srv As Server.frmMain = Nothing, Main As Client.frmMain = Nothing
         Try
-            Dim Ed As usrRecipeEditor_Bean = StartWithEditor(Function() New usrRecipeEditor_Bean, Srv, Main)
+            Dim Ed As usrRecipeEditor_Bean = StartWithEditor(Function(S) S.RecipeEditor_Bean, Srv, Main)
             Dim Points As Func(Of List(Of clsRecipe_by_bean.CurvePoint)) = Function() Ed.CurrentRecipe.CurvePoints.Cast(Of clsRecipe_by_bean.CurvePoint).ToList
             ' Stopped, the roaster gets the first point's temperature.
             Assert.True(WaitFor(Function() Tag(58) = "30"))
@@ -264,6 +257,8 @@ Public Class ClientRecipeAirBeanTests
             End Using
         Finally
             Answer.Dispose()
+            ' The bad file stays open: later Client starts get a folder without it.
+            NewRecipePath()
         End Try
     End Sub
 

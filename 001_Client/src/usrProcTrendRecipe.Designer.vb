@@ -34,7 +34,9 @@ Partial Class usrProcTrendRecipe
         Me.TP_RoR = New System.Windows.Forms.TabPage()
         Me.RecipeEditor_by_RoR = New Client.usrRecipeEditor_RoR()
         Me.TP_Air = New System.Windows.Forms.TabPage()
+        Me.RecipeEditor_Air = New Client.usrRecipeEditor_Air()
         Me.TP_Bean = New System.Windows.Forms.TabPage()
+        Me.RecipeEditor_Bean = New Client.usrRecipeEditor_Bean()
         CType(Me.SC_Main, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SC_Main.Panel1.SuspendLayout()
         Me.SC_Main.Panel2.SuspendLayout()
@@ -161,7 +163,7 @@ Partial Class usrProcTrendRecipe
         '
         'TP_Air
         '
-        ' usrRecipeEditor_Air (Dock Fill) goes here.
+        Me.TP_Air.Controls.Add(Me.RecipeEditor_Air)
         Me.TP_Air.Location = New System.Drawing.Point(4, 22)
         Me.TP_Air.Name = "TP_Air"
         Me.TP_Air.Size = New System.Drawing.Size(268, 310)
@@ -169,15 +171,25 @@ Partial Class usrProcTrendRecipe
         Me.TP_Air.Text = "Air"
         Me.TP_Air.UseVisualStyleBackColor = True
         '
+        'RecipeEditor_Air
+        '
+        Me.RecipeEditor_Air.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.RecipeEditor_Air.Name = "RecipeEditor_Air"
+        '
         'TP_Bean
         '
-        ' usrRecipeEditor_Bean (Dock Fill) goes here.
+        Me.TP_Bean.Controls.Add(Me.RecipeEditor_Bean)
         Me.TP_Bean.Location = New System.Drawing.Point(4, 22)
         Me.TP_Bean.Name = "TP_Bean"
         Me.TP_Bean.Size = New System.Drawing.Size(268, 310)
         Me.TP_Bean.TabIndex = 2
         Me.TP_Bean.Text = "Bean"
         Me.TP_Bean.UseVisualStyleBackColor = True
+        '
+        'RecipeEditor_Bean
+        '
+        Me.RecipeEditor_Bean.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.RecipeEditor_Bean.Name = "RecipeEditor_Bean"
         '
         'usrProcTrendRecipe
         '
@@ -214,4 +226,6 @@ Partial Class usrProcTrendRecipe
     Friend WithEvents RecipeEditor_by_RoR As Client.usrRecipeEditor_RoR
     Friend WithEvents TP_Air As System.Windows.Forms.TabPage
     Friend WithEvents TP_Bean As System.Windows.Forms.TabPage
+    Friend WithEvents RecipeEditor_Air As Client.usrRecipeEditor_Air
+    Friend WithEvents RecipeEditor_Bean As Client.usrRecipeEditor_Bean
 End Class
