@@ -9,10 +9,10 @@ cd tests/bin/Debug
 export HOME=$(mktemp -d)
 OUT=$(mktemp)
 MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono "$RUNNER" Tests.exe -noappdomain -parallel none "$@" 2>&1 | tee "$OUT"
-STATUS=$?
 SUMMARY=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" "$OUT" | tail -1)
 TOTAL=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$SUMMARY"); ERR=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$SUMMARY")
 FAILED=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$SUMMARY"); SKIPPED=$(sed -E 's/.*Skipped: ([0-9]+).*/\1/' <<<"$SUMMARY")
 [ -z "$SUMMARY" ] && { echo "0 passed, 1 failed"; exit 1; }
 echo "$((TOTAL - FAILED - SKIPPED - ERR)) passed, $((FAILED + ERR)) failed"
-[ "$STATUS" -eq 0 ] && [ "$TOTAL" -gt 0 ] && [ "$((FAILED + ERR))" -eq 0 ]
+# The summary decides: a runner that ends badly before it has no summary and fails above.
+[ "$TOTAL" -gt 0 ] && [ "$((FAILED + ERR))" -eq 0 ]

@@ -237,6 +237,7 @@ Public Class ServerJobsTests
                     CType(F, frmAbout).Btn_Ok.PerformClick()
                 End Sub)
             Assert.IsType(Of frmAbout)(About)
+            About.Dispose()
             Main.Hide()
             Main.NotifyIcon1.Visible = True
             Main.NotifyIcon1.GetType.GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main.NotifyIcon1, {EventArgs.Empty})

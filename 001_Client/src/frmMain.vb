@@ -81,9 +81,10 @@ Public Class frmMain
     End Sub
 
     Private Sub MenuItem_About_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_About.Click
-        Dim AboutForm As New frmAbout
-        AboutForm.PlcVersionNr = PlcVersionNr.ToString
-        AboutForm.ShowDialog()
+        Using AboutForm As New frmAbout
+            AboutForm.PlcVersionNr = PlcVersionNr.ToString
+            AboutForm.ShowDialog()
+        End Using
     End Sub
 
     Private Sub MenuItem_Diagnostics_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_Diagnostics.Click

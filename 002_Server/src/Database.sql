@@ -112,7 +112,7 @@ INSERT INTO taglist (mpt_tag_id, mpt_tagname, moeller_address, moeller_eng_ratio
 (85,'max_operating_temperature','.MW29',1,'DB2.DBW42',1,'DB2.DBW42',1);
 
 -- trend_type: 1 PenSource_SYS (online detection on the heartbeat), 4 PenSource_DEVICEVALUE
--- (logged), 7 the work-order pen.
+-- (logged), 7 PenSource_INTERNAL, the work-order pen (logged).
 INSERT INTO trenddef (id, trend_desc, mpt_tag_id, max_dev, trend_type, mpt_tag_id_setp, eng_ratio, eng_units, y_gain) VALUES
 (1,'Air temperature',1,5,4,58,1,'°C',1),
 (2,'Bean temperature',2,5,4,58,1,'°C',1),

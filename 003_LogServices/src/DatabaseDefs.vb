@@ -9,12 +9,15 @@ Public Module DatabaseDefs
     Public DbDstFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "RoasterLog") & Path.DirectorySeparatorChar
     Public DbFile As String = "TrendLog.db3"
 
-    ''' <summary>trenddef.trend_type</summary>
+    ''' <summary>
+    ''' trenddef.trend_type. The Client's work-order pen (trend_type 7) is an internal value that
+    ''' the Server logs like the others.
+    ''' </summary>
     Public Enum PenTypes As Integer
         PenSource_SYS = 1
-        PenSource_INTERNAL = 2
         PenSource_RS232 = 3
         PenSource_DEVICEVALUE = 4
+        PenSource_INTERNAL = 7
     End Enum
 
     ''' <summary>eventdef.event_type</summary>
