@@ -8,7 +8,7 @@ cd tests/bin/Debug
 # The tests write the registry and the settings: they get a home of their own.
 export HOME=$(mktemp -d)
 OUT=$(mktemp)
-MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono "$RUNNER" Tests.exe -noappdomain -parallel none "$@" 2>&1 | tee "$OUT"
+MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" timeout 1800 mono "$RUNNER" Tests.exe -noappdomain -parallel none "$@" 2>&1 | tee "$OUT"
 SUMMARY=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" "$OUT" | tail -1)
 TOTAL=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$SUMMARY"); ERR=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$SUMMARY")
 FAILED=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$SUMMARY"); SKIPPED=$(sed -E 's/.*Skipped: ([0-9]+).*/\1/' <<<"$SUMMARY")

@@ -168,12 +168,13 @@ Public Module RealtimeData
                 End If
                 RTClient.Connect(HostnameServer, PortNumber)
 
+                'send a local job to test the connectivity, posted before the protocol thread
+                'starts, which would otherwise post its own ping on the same job at the same time
+                LocalJob.StartJob(JobTypeNr.Source5_Ping, "")
+
                 RTThread = New ThreadStart(AddressOf Send_RT_ServerJob)
                 t_Thread = New Thread(RTThread)
                 t_Thread.Start()
-
-                'send a local job to test the connectivity
-                LocalJob.StartJob(JobTypeNr.Source5_Ping, "")
 
                 'do until job is done or cancelled
                 Do
