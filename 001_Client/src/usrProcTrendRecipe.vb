@@ -23,6 +23,8 @@ Public Class usrProcTrendRecipe
             ProcessLayout.OpcResource = value
             RoasterSettings.OpcResource = value
             RecipeEditor_by_RoR.OpcResource = value
+            RecipeEditor_Air.OpcResource = value
+            RecipeEditor_Bean.OpcResource = value
         End Set
     End Property
 
@@ -33,6 +35,7 @@ Public Class usrProcTrendRecipe
         Set(ByVal value As Boolean)
             ProcessLayout.Device_is_Online = value
             RoasterSettings.Device_is_Online = value
+            RecipeEditor_Air.Device_is_Online = value
         End Set
     End Property
 

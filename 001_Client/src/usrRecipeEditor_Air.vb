@@ -3,14 +3,16 @@ Imports LogServices.RealtimeData
 ''' <summary>
 ''' The air recipe editor (.RC3 in RecipePath): name, new, load, save, record, play, pause, stop and
 ''' the curve. Each second the recipe gets the roaster's setpoints and its command (tag 77), read
-''' from the Server; the setpoints it plays are written back. It finds the roaster's resource on the
-''' usrProcTrendRecipe it sits on.
+''' from the Server; the setpoints it plays are written back. The screen hands it the roaster's
+''' resource and online state.
 ''' </summary>
 Public Class usrRecipeEditor_Air
     Friend WithEvents CurrentRecipe As clsRecipe_by_air
     Private RJ_Read, RJ_Write As RemoteJob
     Private SP_Temperature, SP_FanSpeed_or_DrumPressure, SP_DrumSpeed, SP_Power, RoasterCommand As Integer
     Private HasDrumPressure As Boolean
+    Public OpcResource As String = ""
+    Public Device_is_Online As Boolean
 
     Public Sub New()
         InitializeComponent()
@@ -27,14 +29,6 @@ Public Class usrRecipeEditor_Air
         ListRecipes()
     End Sub
 
-    Private Function ProcTrendRecipe() As usrProcTrendRecipe
-        Dim C As Control = Me.Parent
-        Do Until C Is Nothing OrElse TypeOf C Is usrProcTrendRecipe
-            C = C.Parent
-        Loop
-        Return C
-    End Function
-
     Private Sub ListRecipes()
         CB_Recipes.Items.Clear()
         Dim D As String = Dir(RecipePath & "\*" & clsRecipe_by_air.DEFAULT_EXTENSION)
@@ -45,7 +39,6 @@ Public Class usrRecipeEditor_Air
     End Sub
 
     Private Sub Tmr_1s_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Tmr_1s.Tick
-        Dim Screen As usrProcTrendRecipe = ProcTrendRecipe()
         ' Results in the order of the tags asked below. The fan button sets the drum pressure where
         ' the roaster has one, as on the roaster panel.
         If RJ_Read.IsDone Then
@@ -57,23 +50,22 @@ Public Class usrRecipeEditor_Air
             RoasterCommand = CInt(Val(RJ_Read.JobResults(5)))
         End If
         CurrentRecipe.TmrTick_1s(1, SP_Temperature, SP_FanSpeed_or_DrumPressure, SP_DrumSpeed, SP_Power, RoasterCommand)
-        If Screen IsNot Nothing AndAlso Screen.Device_is_Online Then
-            RJ_Read.StartJob(JobTypeNr.Source2_ReadPlcValues, Screen.OpcResource, New String() {58, 63, 61, 62, 64, 77}, Nothing)
+        If Device_is_Online Then
+            RJ_Read.StartJob(JobTypeNr.Source2_ReadPlcValues, OpcResource, New String() {58, 63, 61, 62, 64, 77}, Nothing)
         End If
         PB_Curve.Invalidate()
     End Sub
 
     ''' <summary>The setpoint tags of the roaster panel, and the command on tag 77 when there is one.</summary>
     Private Sub CurrentRecipe_SetpointChange(ByVal NewTemperature As Integer, ByVal NewFanSpeed_or_DrumPressure As Integer, ByVal NewDrumSpeed As Integer, ByVal NewPowerSetp As Integer, ByVal NewRoasterCommand As Integer) Handles CurrentRecipe.SetpointChange
-        Dim Screen As usrProcTrendRecipe = ProcTrendRecipe()
-        If Screen Is Nothing Then Exit Sub
+        If OpcResource = "" Then Exit Sub
         Dim Tags As New List(Of String) From {"58", If(HasDrumPressure, "61", "63"), "62", "64"}
         Dim Values As New List(Of String) From {NewTemperature, NewFanSpeed_or_DrumPressure, NewDrumSpeed, NewPowerSetp}
         If NewRoasterCommand <> 0 Then
             Tags.Add("77")
             Values.Add(NewRoasterCommand)
         End If
-        RJ_Write.StartJob(JobTypeNr.Source3_WritePlcValues, Screen.OpcResource, Tags.ToArray, Values.ToArray)
+        RJ_Write.StartJob(JobTypeNr.Source3_WritePlcValues, OpcResource, Tags.ToArray, Values.ToArray)
     End Sub
 
     Private Sub CurrentRecipe_Changed() Handles CurrentRecipe.RecipeContentsChanged, CurrentRecipe.RecipeStateChanged

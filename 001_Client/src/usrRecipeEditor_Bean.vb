@@ -11,6 +11,7 @@ Public Class usrRecipeEditor_Bean
     Private RJ_Write As RemoteJob
     Private DragPoint As clsRecipe_by_bean.CurvePoint
     Private DragFrom As Point
+    Public OpcResource As String = ""
 
     Public Sub New()
         InitializeComponent()
@@ -21,14 +22,6 @@ Public Class usrRecipeEditor_Bean
         TB_Name.Text = CurrentRecipe.RecipeName
         ListRecipes()
     End Sub
-
-    Private Function ProcTrendRecipe() As usrProcTrendRecipe
-        Dim C As Control = Me.Parent
-        Do Until C Is Nothing OrElse TypeOf C Is usrProcTrendRecipe
-            C = C.Parent
-        Loop
-        Return C
-    End Function
 
     Private Sub ListRecipes()
         CB_Recipes.Items.Clear()
@@ -50,9 +43,8 @@ Public Class usrRecipeEditor_Bean
 
     ''' <summary>-1 is the recipe's "no setpoint" (no segment of the curve at that time).</summary>
     Private Sub CurrentRecipe_TemperatureChange(ByVal NewTemperature As Integer) Handles CurrentRecipe.TemperatureChange
-        Dim Screen As usrProcTrendRecipe = ProcTrendRecipe()
-        If Screen Is Nothing Or NewTemperature < 0 Then Exit Sub
-        RJ_Write.StartJob(JobTypeNr.Source3_WritePlcValues, Screen.OpcResource, New String() {"58"}, New String() {NewTemperature})
+        If OpcResource = "" Or NewTemperature < 0 Then Exit Sub
+        RJ_Write.StartJob(JobTypeNr.Source3_WritePlcValues, OpcResource, New String() {"58"}, New String() {NewTemperature})
     End Sub
 
     Private Sub CurrentRecipe_Changed() Handles CurrentRecipe.RecipeContentsChanged, CurrentRecipe.RecipeStateChanged
