@@ -12,15 +12,6 @@ Imports Param = Client.usrRoasterSettings.tRoasterParameters
 Public Class ClientPanelTests
     Private Shared SavedPort As String
 
-    Private Shared Function PumpUntil(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Double = 10) As Boolean
-        Dim Until As Date = Now.AddSeconds(Seconds)
-        Do Until Condition() OrElse Now > Until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Return Condition()
-    End Function
-
     ''' <summary>A timer that hands every form open (message boxes included) to Answer while modal dialogs run.</summary>
     Private Shared Function Answering(ByVal Answer As Action(Of Form)) As Timer
         Dim T As New Timer With {.Interval = 150, .Enabled = True}

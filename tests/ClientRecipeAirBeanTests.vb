@@ -9,15 +9,6 @@ Imports Xunit
 ''' clsRecipe_by_bean.
 ''' </summary>
 Public Class ClientRecipeAirBeanTests
-    Private Shared Function WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Double = 10) As Boolean
-        Dim Until As Date = Now.AddSeconds(Seconds)
-        Do Until Condition() OrElse Now > Until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Return Condition()
-    End Function
-
     Private Shared Function NewRecipePath() As String
         RecipePath = Path.Combine(Path.GetTempPath, "Recipes" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(RecipePath)
@@ -61,7 +52,7 @@ Public Class ClientRecipeAirBeanTests
         Dim Screen As usrProcTrendRecipe = Main.Controls.OfType(Of usrProcTrendRecipe).Single
         Dim E As Control = Editor(Screen)
         Screen.TC_Recipes.SelectedTab = E.Parent
-        Assert.True(WaitFor(Function() Screen.Device_is_Online))
+        Assert.True(PumpUntil(Function() Screen.Device_is_Online))
         Return E
     End Function
 
@@ -87,14 +78,14 @@ Public Class ClientRecipeAirBeanTests
             Ed.Tmr_1s.Interval = 250
             Server.frmMain.DLL_TAGS(0, 58).NewValue = "150"
             Server.frmMain.DLL_TAGS(0, 62).NewValue = "50"
-            Assert.True(WaitFor(Function() Tag(58) = "150"))
-            WaitFor(Function() False, 1)
+            Assert.True(PumpUntil(Function() Tag(58) = "150"))
+            PumpUntil(Function() False, 1)
             Ed.TB_Name.Text = "AirJob"
             Ed.BT_Rec.PerformClick()
-            WaitFor(Function() False, 1.5)
+            PumpUntil(Function() False, 1.5)
             Server.frmMain.DLL_TAGS(0, 58).NewValue = "170"
-            Assert.True(WaitFor(Function() Ed.CurrentRecipe.RecipeLines.Count = 3))
-            WaitFor(Function() False, 2)
+            Assert.True(PumpUntil(Function() Ed.CurrentRecipe.RecipeLines.Count = 3))
+            PumpUntil(Function() False, 2)
             Ed.BT_Stop.PerformClick()
             Assert.True(File.Exists(Path.Combine(RecipePath, "AirJob.RC3")))
             Assert.Contains("AirJob", Ed.CB_Recipes.Items.Cast(Of String))
@@ -108,19 +99,19 @@ Public Class ClientRecipeAirBeanTests
             Assert.All(Lines, Sub(L) Assert.Equal(50.0!, L.DrumSpeed))
 
             ' Loading sets the roaster to the first line; then the operator changes the temperature.
-            WaitFor(Function() False, 1)
+            PumpUntil(Function() False, 1)
             Server.frmMain.DLL_TAGS(0, 58).NewValue = "100"
-            Assert.True(WaitFor(Function() Tag(58) = "100"))
+            Assert.True(PumpUntil(Function() Tag(58) = "100"))
             Dim Seen As New List(Of String)
             Ed.BT_Play.PerformClick()
-            Assert.True(WaitFor(Function()
+            Assert.True(PumpUntil(Function()
                                     If Seen.Count = 0 OrElse Seen.Last <> Tag(58) Then Seen.Add(Tag(58))
                                     Return Ed.CurrentRecipe.CurrentState = clsRecipe_by_air.STATES.STOPPED And Seen.Count >= 3
                                 End Function))
             ' The operator's 100 gives way to the recorded 150, then 170; at the finish the first
             ' line's again.
             Assert.Equal({"100", "150", "170"}, Seen.Take(3))
-            Assert.True(WaitFor(Function() Tag(58) = "150"))
+            Assert.True(PumpUntil(Function() Tag(58) = "150"))
             Assert.Empty(Dialogs)
         Finally
             StopAll(Srv, Main)
@@ -146,7 +137,7 @@ Public Class ClientRecipeAirBeanTests
             Dim Ed As usrRecipeEditor_Bean = StartWithEditor(Function(S) S.RecipeEditor_Bean, Srv, Main)
             Dim Points As Func(Of List(Of clsRecipe_by_bean.CurvePoint)) = Function() Ed.CurrentRecipe.CurvePoints.Cast(Of clsRecipe_by_bean.CurvePoint).ToList
             ' Stopped, the roaster gets the first point's temperature.
-            Assert.True(WaitFor(Function() Tag(58) = "30"))
+            Assert.True(PumpUntil(Function() Tag(58) = "30"))
             Ed.PB_Curve.Refresh()
             ' The point at (0.6, 70) dragged 20 px up.
             Dim P As clsRecipe_by_bean.CurvePoint = Points()(2)
@@ -179,7 +170,7 @@ Public Class ClientRecipeAirBeanTests
             AddHandler Ed.CurrentRecipe.BuzzerRequested, Sub() Buzzers += 1
             Dim Seen As New List(Of Integer)
             Ed.BT_Play.PerformClick()
-            Assert.True(WaitFor(Function()
+            Assert.True(PumpUntil(Function()
                                     Seen.Add(CInt(Tag(58)))
                                     Return Ed.CurrentRecipe.CurrentState = clsRecipe_by_bean.STATES.STOPPED
                                 End Function, 15))
@@ -187,7 +178,7 @@ Public Class ClientRecipeAirBeanTests
             Assert.InRange(Seen.Max, 60, CInt(Saved(3).Item2) + 1)
             Assert.True(Seen.Skip(Seen.IndexOf(Seen.Max)).Min < Seen.Max - 10)
             Assert.Equal(2, Buzzers)
-            Assert.True(WaitFor(Function() Tag(58) = "30"))
+            Assert.True(PumpUntil(Function() Tag(58) = "30"))
             Assert.Empty(Dialogs)
         Finally
             StopAll(Srv, Main)

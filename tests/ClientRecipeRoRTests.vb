@@ -9,12 +9,7 @@ Imports Xunit
 Public Class ClientRecipeRoRTests
 
     Private Shared Function WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Double = 15) As Boolean
-        Dim Until As Date = Now.AddSeconds(Seconds)
-        Do Until Condition() OrElse Now > Until
-            Windows.Forms.Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Return Condition()
+        Return PumpUntil(Condition, Seconds)
     End Function
 
     ''' <summary>Closes every message box that opens while Body runs; returns their titles.</summary>

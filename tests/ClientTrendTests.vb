@@ -11,16 +11,6 @@ Imports Xunit
 ''' </summary>
 Public Class ClientTrendTests
 
-    Private Shared Function PumpUntil(ByVal Done As Func(Of Boolean), Optional ByVal Seconds As Double = 10) As Boolean
-        Dim Until As Date = Now.AddSeconds(Seconds)
-        Do Until Done()
-            If Now > Until Then Return False
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Return True
-    End Function
-
     ''' <summary>A free port, in the Client's settings.</summary>
     Private Shared Function FreePort() As String
         Dim Free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)

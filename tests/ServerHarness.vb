@@ -40,6 +40,16 @@ Public Module ServerHarness
         Return Folder
     End Function
 
+    ''' <summary>Pumps the window messages until the condition holds or the time is up.</summary>
+    Public Function PumpUntil(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Double = 10) As Boolean
+        Dim Until As Date = Now.AddSeconds(Seconds)
+        Do Until Condition() OrElse Now > Until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return Condition()
+    End Function
+
     Public Function GetPrivate(ByVal Obj As Object, ByVal Name As String) As Object
         Dim F As FieldInfo = Obj.GetType.GetField(Name, Flags)
         If F IsNot Nothing Then Return F.GetValue(Obj)

@@ -22,12 +22,7 @@ Public Class ServerLinkTests
 
     ''' <summary>Pumps the timers until Condition holds or Seconds have passed.</summary>
     Private Shared Function WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Double = 5) As Boolean
-        Dim Until As Date = Now.AddSeconds(Seconds)
-        Do Until Condition() OrElse Now > Until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Return Condition()
+        Return PumpUntil(Condition, Seconds)
     End Function
 
     ''' <summary>

@@ -159,16 +159,6 @@ Public Class ServerLoggingTests
         Logger.GetType.GetField("TS_LastEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Logger, Now.AddHours(-4))
     End Sub
 
-    Private Function PumpUntil(ByVal Done As Func(Of Boolean), Optional ByVal Seconds As Double = 10) As Boolean
-        Dim Until As Date = Now.AddSeconds(Seconds)
-        Do Until Done()
-            If Now > Until Then Return False
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Return True
-    End Function
-
     Private Function Scalar(ByVal Sql As String) As Object
         Using Cmd As New SQLite.SQLiteCommand(Sql, DbConnect1)
             Return Cmd.ExecuteScalar()
