@@ -74,6 +74,9 @@ Public Class ClientRecipeAirBeanTests
         Dim Srv As Server.frmMain = Nothing, Main As Client.frmMain = Nothing
         Try
             Dim Ed As usrRecipeEditor_Air = StartWithEditor(Function(S) S.RecipeEditor_Air, Srv, Main)
+            ' Simulated without a PLC, as a start with simulation=true: tag 77 holds no value (-999).
+            Server.frmConnect_Simatic1.Disconnect()
+            Server.frmMain.DLL_TAGS(0, 77).CurrentValue = -999
             ' A recorded second every quarter of a second, for a short take.
             Ed.Tmr_1s.Interval = 250
             Server.frmMain.DLL_TAGS(0, 58).NewValue = "150"
@@ -97,6 +100,9 @@ Public Class ClientRecipeAirBeanTests
             Dim Lines = Ed.CurrentRecipe.RecipeLines.Cast(Of clsRecipe_by_air.RecipeLine).ToList
             Assert.Equal({150.0!, 150, 170}, Lines.Select(Function(L) L.Temperature))
             Assert.All(Lines, Sub(L) Assert.Equal(50.0!, L.DrumSpeed))
+            ' Tag 77 read no value (-999): no roaster command is played back.
+            Assert.All(Lines, Sub(L) Assert.Equal(-999.0!, L.RoasterCommand))
+            Server.My.MyProject.Forms.frmRoasterCommands.RoasterCommandAsInteger = 0
 
             ' Loading sets the roaster to the first line; then the operator changes the temperature.
             PumpUntil(Function() False, 1)
@@ -111,6 +117,7 @@ Public Class ClientRecipeAirBeanTests
             ' The operator's 100 gives way to the recorded 150, then 170; at the finish the first
             ' line's again.
             Assert.Equal({"100", "150", "170"}, Seen.Take(3))
+            Assert.Equal(0, Server.My.MyProject.Forms.frmRoasterCommands.RoasterCommandAsInteger)
             Assert.True(PumpUntil(Function() Tag(58) = "150"))
             Assert.Empty(Dialogs)
         Finally
@@ -161,6 +168,8 @@ Public Class ClientRecipeAirBeanTests
             Dim Saved = Points.Invoke.Select(Function(C) Tuple.Create(Math.Round(C.X_Position, 3), Math.Round(C.Temperature, 3), C.attrib_BuzzerPoint)).ToList
             Ed.BT_New.PerformClick()
             Assert.Equal(4, Points.Invoke.Count)
+            ' The axis reaches the highest setpoint: a new recipe ends at its 180 degrees.
+            Assert.Equal(180.0!, Points.Invoke.Last.Temperature)
             Ed.CB_Recipes.SelectedItem = "BeanJob"
             Ed.BT_Load.PerformClick()
             Assert.Equal(8.0!, Ed.CurrentRecipe.X_axis_Max)
@@ -174,9 +183,8 @@ Public Class ClientRecipeAirBeanTests
                                     Seen.Add(CInt(Tag(58)))
                                     Return Ed.CurrentRecipe.CurrentState = clsRecipe_by_bean.STATES.STOPPED
                                 End Function, 15))
-            ' Up to the dragged point, down towards the end point, then the start point's again.
-            Assert.InRange(Seen.Max, 60, CInt(Saved(3).Item2) + 1)
-            Assert.True(Seen.Skip(Seen.IndexOf(Seen.Max)).Min < Seen.Max - 10)
+            ' Past the dragged point towards the end point's 180, then the start point's again.
+            Assert.InRange(Seen.Max, CInt(Saved(3).Item2) + 10, 180)
             Assert.Equal(2, Buzzers)
             Assert.True(PumpUntil(Function() Tag(58) = "30"))
             Assert.Empty(Dialogs)
@@ -312,8 +320,8 @@ Public Class ClientRecipeAirBeanTests
             Assert.Equal(clsRecipe_by_bean.POINT_ATTRIBUTES.STARTPOINT, Points.First.PointAttribute)
             Assert.Equal(clsRecipe_by_bean.POINT_ATTRIBUTES.ENDPOINT, Points.Last.PointAttribute)
 
-            ' 150 degrees lies above the axis (0 to 100): the point keeps 0. The file ends inside a point.
-            File.WriteAllLines(Path.Combine(RecipePath, "Short.RC2"), {"1200", "0", "20000", "0", "500", "150000", "-1", "1000"})
+            ' 300 degrees lies above the axis (0 to T_Max_Setp): the point keeps 0. The file ends inside a point.
+            File.WriteAllLines(Path.Combine(RecipePath, "Short.RC2"), {"1200", "0", "20000", "0", "500", "300000", "-1", "1000"})
             L.LoadRecipe(Path.Combine(RecipePath, "Short.RC2"))
             Points = L.CurvePoints.Cast(Of clsRecipe_by_bean.CurvePoint).ToList
             Assert.Equal({20.0!, 0}, Points.Select(Function(P) P.Temperature))

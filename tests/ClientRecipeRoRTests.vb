@@ -85,6 +85,11 @@ Public Class ClientRecipeRoRTests
                        Editor.BT_Record.PerformClick()
                        Assert.Equal(clsTrendPen.tTimingModus.Recipe_Rec_or_Play, Screen.TrendMod.TrendCore.TimingModus)
                        Assert.True(WaitFor(Function() Editor.CurrentRecipe.TotalTime >= 4))
+                       ' The session being recorded has no end yet: it is listed as n.a.
+                       Using Sessions As New frmSessionSelect
+                           Sessions.Show()
+                           Assert.Equal("n.a.", Sessions.ListView1.Items(0).SubItems(1).Text)
+                       End Using
                        Editor.BT_Crack.PerformClick()
                        Editor.BT_Stop.PerformClick()
                        Assert.Equal(clsTrendPen.tTimingModus.RealTime, Screen.TrendMod.TrendCore.TimingModus)

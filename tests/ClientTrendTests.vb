@@ -268,7 +268,7 @@ Public Class ClientTrendTests
 
     ''' <summary>
     ''' C5: the pen list offers the logged pens; a pen chosen from it shows the rows that the
-    ''' Server logged for it, on the trend's value range, and follows them in real time.
+    ''' Server logged for it, on the trend's value range (up to T_Max_Setp), and follows them in real time.
     ''' </summary>
     <Fact>
     Public Sub Trend_ChosenPenShowsTheServersLoggedRows_InRealTime()
@@ -279,7 +279,7 @@ Public Class ClientTrendTests
             Dim Trend As usrTrendMod_Paneled = TrendOf(Main)
             Assert.Equal({"Air temperature", "Bean temperature", "Rate of rise", "Power", "Fan speed", "Drum pressure"}, Trend.TrModPenPanel.LB_Pens.Items.Cast(Of ListViewItem).Select(Function(I) I.Text))
             Dim Air As clsTrendPen = ChoosePen(Trend, 1)
-            Assert.Equal({0.0, 100.0}, {Air.Value_Min, Air.Value_Max})
+            Assert.Equal({0.0, 250.0}, {Air.Value_Min, Air.Value_Max})
             Assert.True(PumpUntil(Function() Air.DataArray.Count >= 2, 15))
             Dim Seen As Integer = Air.DataArray.Count
             Assert.True(PumpUntil(Function() Air.DataArray.Count > Seen, 10), "new rows are shown")

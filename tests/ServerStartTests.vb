@@ -4,7 +4,7 @@ Imports Xunit
 Public Class ServerStartTests
     ''' <summary>
     ''' S1: frmMain starts as Sub Main starts it, here without a licence file: the window opens,
-    ''' the dongle stand-in answers 401 and no realtime server is started.
+    ''' the dongle stand-in answers 401 and no realtime server is started; it closes.
     ''' </summary>
     <Fact>
     Public Sub Start_WithoutLicence_AsksTheDongleAndGoesNoFurther()
@@ -20,6 +20,9 @@ Public Class ServerStartTests
             Assert.Equal(401, Dris.GetType.GetField("ret_code").GetValue(Dris))
             Assert.Null(GetType(Server.frmMain).GetField("_RealtimeServer", Flags).GetValue(Main))
             Assert.DoesNotContain("Listening", Main.Text)
+            ' File > Exit closes it.
+            Main.MenuItem_Exit.PerformClick()
+            Assert.True(Main.IsDisposed)
         Finally
             Main.Dispose()
         End Try

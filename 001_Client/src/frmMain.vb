@@ -18,6 +18,8 @@ Public Class frmMain
         RealtimeServer = GetSetting(APPNAME, SETTING, "RealtimeServer", "localhost")
         RealtimeServerPort = CInt(GetSetting(APPNAME, SETTING, "RealtimeServerPort", CStr(TRENDSERVER_PORT)))
         T_Max_Setp = CInt(GetSetting(APPNAME, SETTING, "T_Max_Setp", "250"))
+        ' The temperature axis of the trend and the recipe curves reaches the highest setpoint.
+        Axis_Y_Max_a = T_Max_Setp
         ModeFahrenheit = CBool(GetSetting(APPNAME, SETTING, "ModeFahrenheit", "False"))
         ServerApp = GetSetting(APPNAME, SETTING, "ServerApp", "")
         KeyboardApp = GetSetting(APPNAME, SETTING, "KeyboardApp", "")

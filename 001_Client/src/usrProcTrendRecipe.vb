@@ -52,6 +52,9 @@ Public Class usrProcTrendRecipe
     Private Sub usrProcTrendRecipe_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ' The pens the Server logs (trend types 2 to 4); the work-order pen is the trend's own.
         TrendMod.PenSelectionQuery = "SELECT id,trend_desc FROM trenddef WHERE trend_type IN (2,3,4) ORDER BY id"
+        ' Under Mono the font scales the roaster panel but not its fixed split: the recipe tabs leave
+        ' the panel its whole width, its up and down buttons and the margin beside them.
+        SC_Settings.SplitterDistance = Math.Max(SC_Settings.SplitterDistance, RoasterSettings.BT_ValueUp.Right + 10)
     End Sub
 
     Private Sub TrendMod_TimingModusChangeRequest() Handles TrendMod.TimingModusChangeRequest

@@ -61,7 +61,7 @@ Public Class usrRecipeEditor_Air
         If OpcResource = "" Then Exit Sub
         Dim Tags As New List(Of String) From {"58", If(HasDrumPressure, "61", "63"), "62", "64"}
         Dim Values As New List(Of String) From {NewTemperature, NewFanSpeed_or_DrumPressure, NewDrumSpeed, NewPowerSetp}
-        If NewRoasterCommand <> 0 Then
+        If NewRoasterCommand > 0 Then
             Tags.Add("77")
             Values.Add(NewRoasterCommand)
         End If

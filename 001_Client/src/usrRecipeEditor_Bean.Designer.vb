@@ -23,6 +23,7 @@ Partial Class usrRecipeEditor_Bean
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
+        Me.FLP_Buttons = New System.Windows.Forms.FlowLayoutPanel()
         Me.TB_Name = New System.Windows.Forms.TextBox()
         Me.BT_New = New System.Windows.Forms.Button()
         Me.CB_Recipes = New System.Windows.Forms.ComboBox()
@@ -32,8 +33,25 @@ Partial Class usrRecipeEditor_Bean
         Me.BT_Stop = New System.Windows.Forms.Button()
         Me.PB_Curve = New System.Windows.Forms.PictureBox()
         Me.Tmr_1s = New System.Windows.Forms.Timer(Me.components)
+        Me.FLP_Buttons.SuspendLayout()
         CType(Me.PB_Curve, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
+        '
+        'FLP_Buttons
+        '
+        Me.FLP_Buttons.AutoSize = True
+        Me.FLP_Buttons.Controls.Add(Me.TB_Name)
+        Me.FLP_Buttons.Controls.Add(Me.BT_New)
+        Me.FLP_Buttons.Controls.Add(Me.CB_Recipes)
+        Me.FLP_Buttons.Controls.Add(Me.BT_Load)
+        Me.FLP_Buttons.Controls.Add(Me.BT_Save)
+        Me.FLP_Buttons.Controls.Add(Me.BT_Play)
+        Me.FLP_Buttons.Controls.Add(Me.BT_Stop)
+        Me.FLP_Buttons.Dock = System.Windows.Forms.DockStyle.Top
+        Me.FLP_Buttons.Location = New System.Drawing.Point(0, 0)
+        Me.FLP_Buttons.Name = "FLP_Buttons"
+        Me.FLP_Buttons.Size = New System.Drawing.Size(500, 58)
+        Me.FLP_Buttons.TabIndex = 0
         '
         'TB_Name
         '
@@ -97,10 +115,8 @@ Partial Class usrRecipeEditor_Bean
         '
         'PB_Curve
         '
-        Me.PB_Curve.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
-            Or System.Windows.Forms.AnchorStyles.Left) _
-            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.PB_Curve.BackColor = System.Drawing.Color.White
+        Me.PB_Curve.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PB_Curve.Location = New System.Drawing.Point(0, 58)
         Me.PB_Curve.Name = "PB_Curve"
         Me.PB_Curve.Size = New System.Drawing.Size(500, 278)
@@ -116,21 +132,18 @@ Partial Class usrRecipeEditor_Bean
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.Controls.Add(Me.TB_Name)
-        Me.Controls.Add(Me.BT_New)
-        Me.Controls.Add(Me.CB_Recipes)
-        Me.Controls.Add(Me.BT_Load)
-        Me.Controls.Add(Me.BT_Save)
-        Me.Controls.Add(Me.BT_Play)
-        Me.Controls.Add(Me.BT_Stop)
         Me.Controls.Add(Me.PB_Curve)
+        Me.Controls.Add(Me.FLP_Buttons)
         Me.Name = "usrRecipeEditor_Bean"
         Me.Size = New System.Drawing.Size(500, 336)
+        Me.FLP_Buttons.ResumeLayout(False)
+        Me.FLP_Buttons.PerformLayout()
         CType(Me.PB_Curve, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
+    Friend WithEvents FLP_Buttons As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents TB_Name As System.Windows.Forms.TextBox
     Friend WithEvents BT_New As System.Windows.Forms.Button
     Friend WithEvents CB_Recipes As System.Windows.Forms.ComboBox

@@ -290,7 +290,7 @@ Public Class frmMain
     End Sub
 
     Private Sub frmMain_Closing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        If Not RealtimeServer.ServerIdle Then
+        If IsSomething(RealtimeServer) AndAlso Not RealtimeServer.ServerIdle Then
             If MenuItem_Exit.Enabled Then
                 RealtimeServer.Terminate()
                 frmConnect_Moeller1.Disconnect()

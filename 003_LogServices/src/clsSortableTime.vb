@@ -9,11 +9,8 @@ Public Class clsSortableTime
     ''' A non-empty timestamp string wins over the date.
     ''' </summary>
     Public Sub New(ByVal Time As Date, ByVal TimeStamp As String)
-        If String.IsNullOrEmpty(TimeStamp) Then
-            mDT = Time
-        Else
-            TS = TimeStamp
-        End If
+        mDT = Time
+        If Not String.IsNullOrEmpty(TimeStamp) Then TS = TimeStamp
     End Sub
 
     Public Property DT() As Date
@@ -30,6 +27,8 @@ Public Class clsSortableTime
             Return mDT.ToString(FORMAT, Globalization.CultureInfo.InvariantCulture)
         End Get
         Set(ByVal value As String)
+            ' A stamp that is no time (0, as an open session's end) keeps the date.
+            If Val(value) = 0 Then Exit Property
             mDT = Date.ParseExact(value.PadRight(FORMAT.Length, "0"c), FORMAT, Globalization.CultureInfo.InvariantCulture)
         End Set
     End Property
