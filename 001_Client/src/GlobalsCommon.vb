@@ -352,4 +352,9 @@ Public Module GlobalsCommon
         IsSomething = Not IsNothing(Var)
 
     End Function
+
+    ''' <summary>The names of the recipes with this extension in RecipePath, for a recipe list.</summary>
+    Public Function RecipeNames(ByVal Extension As String) As Object()
+        Return IO.Directory.GetFiles(RecipePath, "*" & Extension).Select(Function(F) CObj(IO.Path.GetFileNameWithoutExtension(F))).ToArray
+    End Function
 End Module

@@ -31,11 +31,7 @@ Public Class usrRecipeEditor_Air
 
     Private Sub ListRecipes()
         CB_Recipes.Items.Clear()
-        Dim D As String = Dir(RecipePath & "\*" & clsRecipe_by_air.DEFAULT_EXTENSION)
-        While D <> ""
-            CB_Recipes.Items.Add(IO.Path.GetFileNameWithoutExtension(D))
-            D = Dir()
-        End While
+        CB_Recipes.Items.AddRange(RecipeNames(clsRecipe_by_air.DEFAULT_EXTENSION))
     End Sub
 
     Private Sub Tmr_1s_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Tmr_1s.Tick

@@ -25,11 +25,7 @@ Public Class usrRecipeEditor_Bean
 
     Private Sub ListRecipes()
         CB_Recipes.Items.Clear()
-        Dim D As String = Dir(RecipePath & "\*" & clsRecipe_by_bean.DEFAULT_EXTENSION)
-        While D <> ""
-            CB_Recipes.Items.Add(IO.Path.GetFileNameWithoutExtension(D))
-            D = Dir()
-        End While
+        CB_Recipes.Items.AddRange(RecipeNames(clsRecipe_by_bean.DEFAULT_EXTENSION))
     End Sub
 
     ''' <summary>

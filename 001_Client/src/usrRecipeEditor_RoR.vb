@@ -188,9 +188,7 @@ Public Class usrRecipeEditor_RoR
 
     Private Sub CB_Name_DropDown(ByVal sender As Object, ByVal e As System.EventArgs) Handles CB_Name.DropDown
         CB_Name.Items.Clear()
-        For Each FileName As String In IO.Directory.GetFiles(RecipePath, "*" & clsRecipe_by_RoR.DEFAULT_EXTENSION)
-            CB_Name.Items.Add(IO.Path.GetFileNameWithoutExtension(FileName))
-        Next
+        CB_Name.Items.AddRange(RecipeNames(clsRecipe_by_RoR.DEFAULT_EXTENSION))
     End Sub
 
     Private Sub BT_New_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BT_New.Click
