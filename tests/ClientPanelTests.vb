@@ -36,10 +36,7 @@ Public Class ClientPanelTests
     ''' </summary>
     Private Shared Function Start(ByRef Srv As Server.frmMain) As Client.frmMain
         ServerHarness.ConfigureRoasters({Common.tCpuType.S7_1200})
-        Dim Free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        Free.Start()
-        Dim Port As String = CStr(CType(Free.LocalEndpoint, Net.IPEndPoint).Port)
-        Free.Stop()
+        Dim Port As String = CStr(FreeLoopbackPort())
         SavedPort = GetSetting("MeltavikLogServerV5", "Settings", "RealtimeServerPort", "9105")
         SaveSetting("MeltavikLogServerV5", "Settings", "RealtimeServerPort", Port)
         SaveSetting("MeltavikLogClientV5", "Settings", "RealtimeServerPort", Port)

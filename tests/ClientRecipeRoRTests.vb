@@ -35,10 +35,7 @@ Public Class ClientRecipeRoRTests
     ''' read the roaster's values.
     ''' </summary>
     Private Shared Sub WithClient(ByVal Body As Action(Of usrProcTrendRecipe))
-        Dim Listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        Listener.Start()
-        Dim Port As String = CStr(CType(Listener.LocalEndpoint, Net.IPEndPoint).Port)
-        Listener.Stop()
+        Dim Port As String = CStr(FreeLoopbackPort())
         SaveSetting("MeltavikLogServerV5", "Settings", "RealtimeServerPort", Port)
         SaveSetting("MeltavikLogClientV5", "Settings", "RealtimeServerPort", Port)
         ServerHarness.ConfigureRoasters({LogServices.Common.tCpuType.S7_1200})

@@ -27,10 +27,7 @@ Public Class ClientStartTests
             End Using
         End Using
         ' A port that nobody listens on.
-        Dim Listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        Listener.Start()
-        Dim Port As Integer = CType(Listener.LocalEndpoint, Net.IPEndPoint).Port
-        Listener.Stop()
+        Dim Port As Integer = FreeLoopbackPort()
         SaveSetting("MeltavikLogClientV5", "Settings", "RealtimeServerPort", CStr(Port))
 
         Dim Main As New Client.frmMain

@@ -13,10 +13,7 @@ Public Class ClientTrendTests
 
     ''' <summary>A free port, in the Client's settings.</summary>
     Private Shared Function FreePort() As String
-        Dim Free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        Free.Start()
-        FreePort = CStr(CType(Free.LocalEndpoint, Net.IPEndPoint).Port)
-        Free.Stop()
+        FreePort = CStr(FreeLoopbackPort())
         SaveSetting("MeltavikLogClientV5", "Settings", "RealtimeServerPort", FreePort)
     End Function
 

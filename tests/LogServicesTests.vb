@@ -10,10 +10,7 @@ Public Class RealtimeTests
     Private Shared NextPort As Integer
 
     Private Shared Sub TakeFreePort()
-        Dim Listener As New TcpListener(Net.IPAddress.Loopback, 0)
-        Listener.Start()
-        NextPort = CType(Listener.LocalEndpoint, Net.IPEndPoint).Port
-        Listener.Stop()
+        NextPort = FreeLoopbackPort()
     End Sub
 
     Friend Shared Function RunJob(ByVal Client As clsRealtimeClient, ByVal Type As JobTypeNr, ByVal Resource As String, Optional ByVal Items() As String = Nothing, Optional ByVal Values() As String = Nothing) As String()

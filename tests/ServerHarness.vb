@@ -40,6 +40,14 @@ Public Module ServerHarness
         Return Folder
     End Function
 
+    ''' <summary>A TCP port on this machine that nothing listens on now.</summary>
+    Public Function FreeLoopbackPort() As Integer
+        Dim Listener As New Net.Sockets.TcpListener(IPAddress.Loopback, 0)
+        Listener.Start()
+        FreeLoopbackPort = CType(Listener.LocalEndpoint, IPEndPoint).Port
+        Listener.Stop()
+    End Function
+
     ''' <summary>Pumps the window messages until the condition holds or the time is up.</summary>
     Public Function PumpUntil(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Double = 10) As Boolean
         Dim Until As Date = Now.AddSeconds(Seconds)
@@ -86,10 +94,7 @@ Public Module ServerHarness
         frmConnect_Simatic1 = New frmConnect_Simatic
         ' A Server that runs beside the tests holds the port of the settings: then any free one.
         If IPGlobalProperties.GetIPGlobalProperties.GetActiveTcpListeners.Any(Function(L) L.Port = RealtimeServerPort) Then
-            Dim Listener As New Net.Sockets.TcpListener(IPAddress.Loopback, 0)
-            Listener.Start()
-            RealtimeServerPort = CType(Listener.LocalEndpoint, IPEndPoint).Port
-            Listener.Stop()
+            RealtimeServerPort = FreeLoopbackPort()
         End If
         Main.GetType.GetProperty("RealtimeServer", Flags).SetValue(Main, New RealtimeData.clsRealtimeServer(MaxNrOfClients, RealtimeServerPort), Nothing)
         If DbConnectionOpen Then CallPrivate(Main, "EnableAuthorisation")

@@ -34,10 +34,7 @@ Public Class ServerLinkTests
         If frmConnect_Simatic1 IsNot Nothing Then frmConnect_Simatic1.Dispose()
         If frmConnect_Moeller1 IsNot Nothing Then frmConnect_Moeller1.Dispose()
         SavedPort = GetSetting("MeltavikLogServerV5", "Settings", "RealtimeServerPort", "9105")
-        Dim Free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        Free.Start()
-        SaveSetting("MeltavikLogServerV5", "Settings", "RealtimeServerPort", CStr(CType(Free.LocalEndpoint, Net.IPEndPoint).Port))
-        Free.Stop()
+        SaveSetting("MeltavikLogServerV5", "Settings", "RealtimeServerPort", CStr(FreeLoopbackPort()))
         Return ServerHarness.StartBehindLicence()
     End Function
 
