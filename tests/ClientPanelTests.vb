@@ -171,7 +171,8 @@ Public Class ClientPanelTests
     ''' </summary>
     <Fact>
     Public Sub NumericKeypad_FromTheActionEditor_SetsTheValueWithinTheLimits()
-        Dim Edit As New Client.frmRecipeActionsEdit With {.EditObject = New Client.clsRecipe_by_RoR.clsRecipeAction}
+        Dim Edit As New Client.frmRecipeActionsEdit With {.EditObject = New Client.clsRecipe_by_RoR.clsRecipeAction With {.ActionDuration = -1}}
+        Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Dim Keys As String() = {}
         Dim Keypad As Timer = Answering(Sub(F)
                                             Dim K As Client.frmNumKey = TryCast(F, Client.frmNumKey)
@@ -184,6 +185,10 @@ Public Class ClientPanelTests
                                         End Sub)
         Try
             Edit.Show()
+            ' An infinite action (-1) switched to timed starts at 0 s.
+            Edit.RB_Infinite.Checked = True
+            Edit.RB_Timed.Checked = True
+            Assert.Equal(0.0F, Edit.UpDn_ActionDuration_b.Value)
             Edit.CB_Action.SelectedItem = tRoasterCommands.Override_Setpoint_Drumspeed
             Dim UpDn As Client.usrNumUpDn_Touch = Edit.UpDn_ActionParameter
             For Each Typed In {({"Button6", "Button2"}, 62.0F), ({"Button9", "Button9"}, 75.0F), ({"Button1"}, 35.0F)}
@@ -191,7 +196,20 @@ Public Class ClientPanelTests
                 ServerHarness.CallPrivate(UpDn.PictureBox1, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
                 Assert.Equal(Typed.Item2, UpDn.Value)
             Next
+            ' With a decimal comma the fraction is kept.
+            UpDn.DecimalPlaces = 1
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Keys = {"Button6", "Button2", "ButtonDec", "Button5"}
+            ServerHarness.CallPrivate(UpDn.PictureBox1, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+            Assert.Equal(62.5F, UpDn.Value)
+            ' A power override stored as 1 shows 0, and OK stores 1 again.
+            Edit.EditObject = New Client.clsRecipe_by_RoR.clsRecipeAction With {.ActionType = tRoasterCommands.Override_Setpoint_Power, .ActionParameter = 1}
+            ServerHarness.CallPrivate(Edit, "frmRecipeActionsEdit_Shown", Nothing, EventArgs.Empty)
+            Assert.Equal(0.0F, UpDn.Value)
+            Edit.PB_Ok.PerformClick()
+            Assert.Equal(1.0F, Edit.EditObject.ActionParameter)
         Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
             Keypad.Dispose()
             Edit.Close()
         End Try
@@ -294,7 +312,8 @@ Public Class ClientPanelTests
 
     ''' <summary>
     ''' Before a write every setpoint is brought into its limits: air 5 to T_Max_Setp, fan 0 to 100,
-    ''' drum 35 to 75, power 0 to the PLC's maximum, drum pressure within the roaster's range.
+    ''' drum 35 to 75, power 0 to the PLC's maximum, drum pressure within the roaster's range
+    ''' unless the roaster has none (-999).
     ''' </summary>
     <Fact>
     Public Sub Setpoints_AreClampedToTheirLimitsBeforeTheyAreWritten()
@@ -307,7 +326,8 @@ Public Class ClientPanelTests
         P.Online_Setp_MaxDrumPressure = 200
         Try
             For Each Case_ In {({400, 120, 90, 150, 300}, "58;250;63;100;62;75;64;101;61;200;"),
-                               ({1, -5, 10, -3, 5}, "58;5;63;0;62;35;64;0;61;20;")}
+                               ({1, -5, 10, -3, 5}, "58;5;63;0;62;35;64;0;61;20;"),
+                               ({100, 50, 50, 50, -999}, "58;100;63;50;62;50;64;50;61;-999;")}
                 P.Online_Setp_AirTemp = Case_.Item1(0)
                 P.Online_Setp_FanSpeed = Case_.Item1(1)
                 P.Online_Setp_DrumSpeed = Case_.Item1(2)

@@ -294,6 +294,14 @@ Public Class ClientRecipeAirBeanTests
         Assert.Equal(1, Buzzers)
         Assert.Equal("100/0", Sent.Last)
         Assert.Equal(clsRecipe_by_air.STATES.STOPPED, R.CurrentState)
+        ' Stopped in line 1 and played again, line 1 is sent again.
+        R.CurrentState = clsRecipe_by_air.STATES.PLAY
+        R.TmrTick_1s(1, 0, 0, 0, 0, 0)
+        R.CurrentState = clsRecipe_by_air.STATES.STOPPED
+        Sent.Clear()
+        R.CurrentState = clsRecipe_by_air.STATES.PLAY
+        R.TmrTick_1s(1, 0, 0, 0, 0, 0)
+        Assert.Equal({"100/0", "100/0"}, Sent)
     End Sub
 
     <Fact>

@@ -194,11 +194,15 @@ Public Class ClientRecipeRoRTests
             Saved.RecipeLines.Add(New clsRecipe_by_RoR.clsRecipeLine With {.Index = 1, .AirTempSetp = 215})
             Saved.BuzzerPoints.Add(New clsRecipe_by_RoR.clsBuzzerPoint With {.Position = 1, .Identifier = clsRecipe_by_RoR.EVENT_IDENTIFIERS.IDENTIFIER_CR2})
             Saved.RecipeActions.Add(New clsRecipe_by_RoR.clsRecipeAction With {.TriggerType = clsRecipe_by_RoR.clsRecipeAction.tTRIGGERTYPE.BeanTemperature,
-                                    .TriggerParameter = 190, .ActionType = tRoasterCommands.Intake_Open, .ActionDuration = 15})
+                                    .TriggerParameter = 190, .ActionType = tRoasterCommands.Intake_Open, .ActionDuration = 15, .ActionParameter = 2.5})
             Saved.SaveRecipe()
             Assert.Empty(Directory.GetFiles(Folder))
             Saved.RecipeName = "Round"
+            ' A culture with a decimal comma saves the same file.
+            Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
             Saved.SaveRecipe()
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
             Dim FileName As String = Folder & "\Round" & clsRecipe_by_RoR.DEFAULT_EXTENSION
 
             Dim Loaded As New clsRecipe_by_RoR(Folder)
@@ -211,7 +215,7 @@ Public Class ClientRecipeRoRTests
             Assert.Equal(1, BP.Position)
             Dim RA As clsRecipe_by_RoR.clsRecipeAction = Loaded.RecipeActions.Cast(Of clsRecipe_by_RoR.clsRecipeAction).Single
             Assert.Equal(clsRecipe_by_RoR.clsRecipeAction.tTRIGGERTYPE.BeanTemperature, RA.TriggerType)
-            Assert.Equal({190.0F, 15.0F}, {RA.TriggerParameter, RA.ActionDuration})
+            Assert.Equal({190.0F, 15.0F, 2.5F}, {RA.TriggerParameter, RA.ActionDuration, RA.ActionParameter})
             Assert.Equal(tRoasterCommands.Intake_Open, RA.ActionType)
 
             ' A missing file leaves the recipe as it was.

@@ -382,12 +382,20 @@ Public Class ClientTrendTests
         For Each E As Tuple(Of Integer, Date) In {Tuple.Create(100, Base.AddHours(-2)), Tuple.Create(103, Base.AddSeconds(10)), Tuple.Create(105, Base.AddSeconds(40))}
             Events &= "INSERT INTO eventlog (event_id,device_id,event_timestamp,event_param,signal_level) values(" & E.Item1 & ",1," & New clsSortableTime(E.Item2, "").ToString & ",'',0);"
         Next
-        NewDatabase(TrendRows(1, Enumerable.Range(0, 30).Select(Function(N) Base.AddSeconds(2 * N)), Function(N) 150 + N) & Events)
+        ' An icon file that is missing leaves its event without an icon.
+        NewDatabase(TrendRows(1, Enumerable.Range(0, 30).Select(Function(N) Base.AddSeconds(2 * N)), Function(N) 150 + N) & Events & "UPDATE eventdef SET icon_image = 'Missing.png' WHERE event_id = 103;")
         Dim Main As Client.frmMain = StartClient()
         Try
             Dim Trend As usrTrendMod_Paneled = TrendOf(Main)
             Dim Air As clsTrendPen = ChoosePen(Trend, 1)
             Assert.Equal(30, Air.DataArray.Count)
+            ' A pen taken off and registered again reads its points of the same span again.
+            Dim Cache As New clsDataSet, From As New clsSortableTime(Base.AddSeconds(-1), ""), Till As New clsSortableTime(Base.AddMinutes(1), "")
+            Cache.RegisterTrendpen(1)
+            Assert.Equal(30, Cache.AquireData(1, 1, From, Till).Count)
+            Cache.UnregisterTrendpen(1)
+            Cache.RegisterTrendpen(1)
+            Assert.Equal(30, Cache.AquireData(1, 1, From, Till).Count)
             For N As Integer = 1 To 5
                 Trend.ToolStripButton2.PerformClick()
             Next
@@ -396,6 +404,9 @@ Public Class ClientTrendTests
             Dim List As ListView = Trend.TrModEventPanel.ListView1
             Assert.True(PumpUntil(Function() List.Items.Count = 2))
             Assert.Equal({"1st crack", "Recipe record start"}, List.Items.Cast(Of ListViewItem).Select(Function(I) I.SubItems(2).Text))
+            ' A selection with no item focused picks nothing.
+            List.Items(1).Selected = True
+            List.Items(1).Selected = False
             List.Items(0).Focused = True
             List.Items(0).Selected = True
             Trend.ToolStripButton9.PerformClick()

@@ -30,6 +30,7 @@ Public Class clsDataSet
     Sub UnregisterTrendpen(ByVal ID As Integer)
         If arrRegisteredPensList.Contains(ID.ToString) Then
             arrRegisteredPensList.Remove(ID.ToString)
+            arrRetrievedPensList.Remove(ID.ToString)
             ' We need to Remove ALL datapoints from all associated Trendpens!
             Dim DataPoint As clsTrendPen.clsTrendPoint
             ' Matches are collected first and removed afterwards, because the indexed loop's bound

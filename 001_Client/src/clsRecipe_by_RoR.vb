@@ -740,15 +740,16 @@ Public Class clsRecipe_by_RoR
                 For Each RL In RecipeLines
                     RL_Field(0) = CStr(RL.Index)
                     ' Setpoints are rounded to whole numbers before formatting, so 212.6 is saved
-                    ' as 213.0. Measured values in fields 6 to 8 keep one decimal.
-                    RL_Field(1) = Math.Round(RL.AirTempSetp).ToString("F1")
-                    RL_Field(2) = Math.Round(RL.FanSpeed_or_DrumPressure).ToString("F1")
-                    RL_Field(3) = Math.Round(RL.DrumSpeed).ToString("F1")
-                    RL_Field(4) = Math.Round(RL.PowerSetp).ToString("F1")
-                    RL_Field(5) = Math.Round(RL.RoasterCommand).ToString("F1")
-                    RL_Field(6) = RL.AirTempAct.ToString("F1")
-                    RL_Field(7) = RL.BeanTempAct.ToString("F1")
-                    RL_Field(8) = RL.RateOfRiseAct.ToString("F1")
+                    ' as 213.0. Measured values in fields 6 to 8 keep one decimal. Numbers are
+                    ' written with a point whatever the culture, as Val reads them back.
+                    RL_Field(1) = Math.Round(RL.AirTempSetp).ToString("F1", Globalization.CultureInfo.InvariantCulture)
+                    RL_Field(2) = Math.Round(RL.FanSpeed_or_DrumPressure).ToString("F1", Globalization.CultureInfo.InvariantCulture)
+                    RL_Field(3) = Math.Round(RL.DrumSpeed).ToString("F1", Globalization.CultureInfo.InvariantCulture)
+                    RL_Field(4) = Math.Round(RL.PowerSetp).ToString("F1", Globalization.CultureInfo.InvariantCulture)
+                    RL_Field(5) = Math.Round(RL.RoasterCommand).ToString("F1", Globalization.CultureInfo.InvariantCulture)
+                    RL_Field(6) = RL.AirTempAct.ToString("F1", Globalization.CultureInfo.InvariantCulture)
+                    RL_Field(7) = RL.BeanTempAct.ToString("F1", Globalization.CultureInfo.InvariantCulture)
+                    RL_Field(8) = RL.RateOfRiseAct.ToString("F1", Globalization.CultureInfo.InvariantCulture)
                     For i = 0 To 8
                         WriteLine(FN, RL_Field(i))
                     Next
@@ -777,10 +778,10 @@ Public Class clsRecipe_by_RoR
                     RL_Field(0) = CStr(0)
                     RL_Field(1) = CStr(EVENT_IDENTIFIERS.IDENTIFIER_RECIPE_ACTION)
                     RL_Field(2) = CStr(RA.TriggerType)
-                    RL_Field(3) = CStr(RA.TriggerParameter)
+                    RL_Field(3) = Str(RA.TriggerParameter)
                     RL_Field(4) = CStr(RA.ActionType)
-                    RL_Field(5) = CStr(RA.ActionDuration)
-                    RL_Field(6) = CStr(RA.ActionParameter)
+                    RL_Field(5) = Str(RA.ActionDuration)
+                    RL_Field(6) = Str(RA.ActionParameter)
                     For TmpShort = 7 To 8
                         RL_Field(TmpShort) = "-1"
                     Next
@@ -791,6 +792,7 @@ Public Class clsRecipe_by_RoR
                 FileClose(FN)
             End If
         Catch ex As Exception
+            FileClose(FN)
             MsgBox(ex.Message.ToString, MsgBoxStyle.Exclamation, "Error while saving Recipe")
         End Try
     End Sub

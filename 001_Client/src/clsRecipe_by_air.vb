@@ -283,6 +283,7 @@ Public Class clsRecipe_by_air
         'Or the equipment needs the buzzer at that timepoint again
         m_CurrentState = STATES.STOPPED
         m_Play_LineNr = 0
+        m_Play_LineNr_prev = 0
         m_Play_Elapsed = 0
 
         For Each B As BuzzerPoint In BuzzerPoints
@@ -368,10 +369,11 @@ Public Class clsRecipe_by_air
     ''' .RCP is moved to RCP_BACKUP, so a later run skips it.
     ''' </summary>
     Public Sub ConvertRecipes()
+        Dim F As Integer = FreeFile()
         Try
             Dim D As String = Dir(GlobalsCommon.RecipePath & "\*.RCP", vbNormal)
             While D <> ""
-                Dim F As Integer = FreeFile()
+                F = FreeFile()
                 FileOpen(F, GlobalsCommon.RecipePath & "\" & D, OpenMode.Input)
                 'Clears a possible existing previous recipe, ready to load a new one
                 FlushRecipe()
@@ -410,6 +412,7 @@ Public Class clsRecipe_by_air
             End While
         Catch EX As Exception
             ' An error ends the whole conversion. Files already converted stay moved.
+            FileClose(F)
             MsgBox(EX.Message, vbExclamation, "Converting .RCP recipes")
         End Try
         ' This runs after success and after failure, and the last converted recipe stays

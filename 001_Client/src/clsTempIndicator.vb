@@ -132,5 +132,8 @@ Public Class clsTempIndicator
         brush.Dispose()
         outline_dark.Dispose()
         outline_light.Dispose()
+        font.Dispose()
+        txtbrush.Dispose()
+        format.Dispose()
     End Sub
 End Class

@@ -174,7 +174,12 @@ Public Class clsTrendPen
                     ' An empty icon_image means no icon for that event. The column value is
                     ' passed to Bitmap as a file name.
                     If EvTemNm.Length > 0 Then
-                        EvImage = New Bitmap(EvTemNm)
+                        Try
+                            EvImage = New Bitmap(EvTemNm)
+                        Catch ex As Exception
+                            ' A missing or unreadable icon file leaves that event without an icon.
+                            Continue While
+                        End Try
                         EvImg = New clsEventImage
                         EvImg.ID = EvID
                         EvImg.EventImage = EvImage
@@ -528,6 +533,7 @@ Public Class clsTrendPen
                 DbReader1 = DbCommand1.ExecuteReader
             Catch ex As Exception
                 DbReader1.Close()
+                Cursor.Current = Cursors.Default
                 Exit Sub
             End Try
             While DbReader1.Read
@@ -579,6 +585,7 @@ Public Class clsTrendPen
                     DbReader1 = DbCommand1.ExecuteReader
                 Catch ex As Exception
                     DbReader1.Close()
+                    Cursor.Current = Cursors.Default
                     Exit Sub
                 End Try
                 While DbReader1.Read

@@ -39,6 +39,7 @@ Public Class frmActualTemp_Large
         e.Graphics.DrawImage(My.Resources.icon_finish_25x25, lineheight, ypos, iconheight, iconheight)
         e.Graphics.DrawString(tTimeRemain, Font1, System.Drawing.Brushes.Black, _
                               (lineheight + iconheight + lineheight), ypos)
+        Font1.Dispose()
     End Sub
 
     Private Sub frmActualTemp_Large_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing

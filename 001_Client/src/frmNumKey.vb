@@ -159,7 +159,7 @@ Public Class frmNumKey
         Try
             ' Val reads only the leading numeric part, so an empty string or a lone "-" evaluates
             ' to 0.
-            Evaluated_EditValue = Math.Round(Val(EditValue), mUpdn_Caller.DecimalPlaces)
+            Evaluated_EditValue = Math.Round(Val(EditValue.Replace(My.Application.Culture.NumberFormat.NumberDecimalSeparator, ".")), mUpdn_Caller.DecimalPlaces)
         Catch ex As Exception
             Evaluated_EditValue = CallerMinimum()
         End Try

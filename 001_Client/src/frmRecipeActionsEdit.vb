@@ -64,7 +64,7 @@ Public Class frmRecipeActionsEdit
 
             ' The power parameter is stored one higher than shown, so 1 is taken off for display:
             ' a stored 51 shows as 50.
-            If CB_Action.SelectedItem = tRoasterCommands.Override_Setpoint_Power And UpDn_ActionParameter.Value > 1 Then
+            If CB_Action.SelectedItem = tRoasterCommands.Override_Setpoint_Power And UpDn_ActionParameter.Value >= 1 Then
                 UpDn_ActionParameter.Value -= 1
             End If
 
@@ -192,7 +192,7 @@ Public Class frmRecipeActionsEdit
         If RB_Timed.Checked Then
             ' 90 s shows as 1 min and 30 s.
             UpDn_ActionDuration_a.Value = EditObject.ActionDuration \ 60
-            UpDn_ActionDuration_b.Value = EditObject.ActionDuration Mod 60
+            UpDn_ActionDuration_b.Value = Math.Max(EditObject.ActionDuration, 0) Mod 60
         End If
     End Sub
 

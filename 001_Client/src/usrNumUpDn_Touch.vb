@@ -126,6 +126,7 @@ Public Class usrNumUpDn_Touch
             If PopUp.ShowDialog = Windows.Forms.DialogResult.OK Then
                 PublishNewValue()
             End If
+            PopUp.Dispose()
             PictureBox1.Refresh()
         End If
     End Sub
@@ -196,6 +197,7 @@ Public Class usrNumUpDn_Touch
 
         ' The value font follows the control height: 26 pixels gives an 18-pixel font. MinimumSize
         ' of 20 keeps this size positive.
+        MyFontValue.Dispose()
         MyFontValue = New Font("Microsoft Sans Serif", Me.Height - 8.0F, FontStyle.Regular, GraphicsUnit.Pixel)
     End Sub
 

@@ -534,7 +534,7 @@ Public Class usrRoasterSettings
         If Me.Online_Setp_Power > MaxPwr_By_Version() Then
             Me.Online_Setp_Power = MaxPwr_By_Version()
         End If
-        If Me.Online_Setp_DrumPressure < Me.Online_Setp_MinDrumPressure Then
+        If Me.Online_Setp_DrumPressure <> -999 And Me.Online_Setp_DrumPressure < Me.Online_Setp_MinDrumPressure Then
             Me.Online_Setp_DrumPressure = Me.Online_Setp_MinDrumPressure
         End If
         If Me.Online_Setp_DrumPressure > Me.Online_Setp_MaxDrumPressure Then
@@ -763,6 +763,7 @@ Public Class usrRoasterSettings
         ValueButtonRelease()
     End Sub
     Private Sub ClickAndHold_Tick(sender As System.Object, e As System.EventArgs) Handles ClickAndHold.Tick
+        ClickAndHold.Enabled = False
         ClickRepeatInterval_Tick(sender, e)
         ClickRepeatInterval.Enabled = True
     End Sub

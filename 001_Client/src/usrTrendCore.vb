@@ -345,6 +345,7 @@ Public Class usrTrendCore
   If (DragBusy = True) Then
    Dim SelectionAreaBrush As New SolidBrush(Color.Silver)
    e.Graphics.FillRectangle(SelectionAreaBrush, SelectionArea)
+   SelectionAreaBrush.Dispose()
   End If
 
   Draw_X_Grid_Relative(e.Graphics, ClientArea)
@@ -382,8 +383,10 @@ Public Class usrTrendCore
   '*******************************************************************************************
   'Create a new bitmap every time the background needs to be redrawn.
   '*******************************************************************************************
+  Dim OldBitmap As Bitmap = TrendBackgroundBitmap
   TrendBackgroundBitmap = New Bitmap(PB1.Width, PB1.Height)
   PB1.BackgroundImage = TrendBackgroundBitmap
+  If OldBitmap IsNot Nothing Then OldBitmap.Dispose()
 
   'Use the Import setting to set the background color
   Select Case TimingModus
@@ -412,6 +415,8 @@ Public Class usrTrendCore
 
   'Draw the X and Y axis
   DrawStaticAxis(g, ClientArea)
+  s.Dispose()
+  g.Dispose()
 
   '*************************************************************************
   ' END of automatic background drawing
@@ -628,8 +633,8 @@ Public Class usrTrendCore
    ' h view 600 px wide gives (60-20)/3600*600 = 6.7 px.
    HourOffset = (60 - TextHour.Second) / (p.View_NrHours * 3600) * ChartArea.Width
 
-   ' Minutes is the 0-59 component of the offset only; a negative offset starts one higher.
-   TextHour_Offset = 0 - AxisTimeOffset.Minutes
+   ' The whole minutes of the offset, hours included; a negative offset starts one higher.
+   TextHour_Offset = 0 - Fix(AxisTimeOffset.TotalMinutes)
    If (AxisTimeOffset.TotalMinutes < 0) Then
     TextHour_Offset += 1
    End If

@@ -25,7 +25,9 @@ Public Class usrTrendEventPanel
 #End Region
 
     Private Sub ListView1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView1.SelectedIndexChanged
-        ' Each item needs a sixth subitem holding date text for CDate.
+        ' Each item needs a sixth subitem holding date text for CDate. A list cleared or refilled
+        ' has no focused item.
+        If ListView1.FocusedItem Is Nothing Then Exit Sub
         RaiseEvent EventSelected(CDate(ListView1.FocusedItem.SubItems.Item(5).Text))
     End Sub
 

@@ -369,6 +369,8 @@ Public Class usrTrendMod_Paneled
                 MsgBox(My.Resources.Strings.INF_EXPORT_SUCCESS, MsgBoxStyle.Information)
 
             Catch ex As Exception
+                FileClose(IFNR)
+                If IsSomething(DbReader1) Then DbReader1.Close()
                 Cursor.Current = Cursors.Default
                 MsgBox(My.Resources.Strings.INF_EXPORT_FAILED & vbCrLf & ex.Message, MsgBoxStyle.Exclamation)
             End Try
@@ -869,11 +871,13 @@ Public Class usrTrendMod_Paneled
                 g.FillRectangle(s, X, Y, CSng(0.75 * LineHeight), CSng(0.75 * LineHeight))
                 g.DrawRectangle(Pens.Black, X, Y, CSng(0.75 * LineHeight), CSng(0.75 * LineHeight))
                 g.DrawString(PenText, f, Brushes.Black, X + LineHeight, Y)
+                s.Dispose()
 
                 LineNr = LineNr + 1
             End If
 
         Next
+        f.Dispose()
     End Sub
 
 
