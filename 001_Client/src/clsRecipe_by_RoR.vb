@@ -792,7 +792,6 @@ Public Class clsRecipe_by_RoR
                 FileClose(FN)
             End If
         Catch ex As Exception
-            FileClose(FN)
             MsgBox(ex.Message.ToString, MsgBoxStyle.Exclamation, "Error while saving Recipe")
         End Try
     End Sub

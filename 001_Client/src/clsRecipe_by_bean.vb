@@ -401,11 +401,11 @@ Public Class clsRecipe_by_bean
         End Function
     End Class
     Public Sub SaveRecipe()
-        Dim FNum As Integer
         Try
             ' Recipes still named DEFAULT_NAME are never written.
             If RecipeName <> DEFAULT_NAME Then
                 Dim Filename As String = m_DefaultPath & "\" & RecipeName & DEFAULT_EXTENSION
+                Dim FNum As Integer
                 FNum = FreeFile()
                 FileOpen(FNum, Filename, OpenMode.Output)
                 ' File layout: X_axis_Max, then one X*1000, Temperature*1000, buzzer triple per
@@ -422,7 +422,6 @@ Public Class clsRecipe_by_bean
                 ResetRecipe()
             End If
         Catch ex As Exception
-            FileClose(FNum)
             MsgBox(ex.Message.ToString, MsgBoxStyle.Exclamation, "Error while saving Recipe")
         End Try
     End Sub

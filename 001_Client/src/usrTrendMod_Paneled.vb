@@ -369,7 +369,6 @@ Public Class usrTrendMod_Paneled
                 MsgBox(My.Resources.Strings.INF_EXPORT_SUCCESS, MsgBoxStyle.Information)
 
             Catch ex As Exception
-                FileClose(IFNR)
                 If IsSomething(DbReader1) Then DbReader1.Close()
                 Cursor.Current = Cursors.Default
                 MsgBox(My.Resources.Strings.INF_EXPORT_FAILED & vbCrLf & ex.Message, MsgBoxStyle.Exclamation)
