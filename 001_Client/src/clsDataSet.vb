@@ -110,6 +110,8 @@ Public Class clsDataSet
             Try
                 GlobalsCommon.DbReader1 = GlobalsCommon.DbCommand1.ExecuteReader
             Catch ex As Exception
+                arrDataPoints.Clear()
+                arrRetrievedPensList.Clear()
                 GlobalsCommon.DbReader1.Close()
                 Return arrReturnValue
             End Try

@@ -1044,6 +1044,7 @@ Public Class clsRecipe_by_RoR
                         textBrush = New SolidBrush(Color.Black)
                 End Select
                 g.DrawString(addOn, TrendBackgroundTextFont, textBrush, X, Y)
+                textBrush.Dispose()
                 Y = Y + 25
             Next
         Else
@@ -1273,6 +1274,7 @@ Public Class clsRecipe_by_RoR
                     CalcBrush.Color = Color.Yellow
             End Select
             g.FillEllipse(CalcBrush, Rect)
+            CalcBrush.Dispose()
         Next
 
         '
@@ -1304,6 +1306,7 @@ Public Class clsRecipe_by_RoR
         End If
 
         Pen1.Dispose()
+        SlideColor.Dispose()
     End Sub
 #End Region
 

@@ -540,7 +540,7 @@ Public Class clsRecipe_by_air
             ' Example: TotalTime 600 with 5 ticks gives the labels 0:00, 2:30, 5:00, 7:30,
             ' 10:00.
             Dim A_s As New TimeSpan(0, 0, CInt(I * (Me.TotalTime / (X_NrOfTicks - 1))))
-            Dim A_min As Integer = A_s.Minutes
+            Dim A_min As Integer = CInt(Math.Floor(A_s.TotalMinutes))
             Dim A_sec As Integer = A_s.Seconds
             Dim S As String = CStr(A_min) & ":" & A_sec.ToString("d02")
             FormLbl.FormatFlags = StringFormatFlags.LineLimit

@@ -234,7 +234,7 @@ Public Class clsTrendPen
 
     Public Function X_To_DataPointTimeStamp(ByVal X_Position As Double, ByVal ClientWidth As Double, ByVal X_Origin As Double) As DateTime
         Dim NearestPointTS As DateTime
-        Dim NearestPointDistSec As Double
+        Dim NearestPointDistSec As Double = Double.MaxValue
         Dim ExactTimeStamp As DateTime
         Dim X_DistanceSec As Double
         Dim i As Integer
@@ -246,9 +246,8 @@ Public Class clsTrendPen
             For i = 0 To (L - 1)
                 With CType(arrDataPoints(i), clsTrendPoint)
                     X_DistanceSec = Math.Abs(.Timestamp.Subtract(ExactTimeStamp).TotalHours)
-                    ' A distance of 0 also counts as nothing found yet. The loop ends at the
-                    ' first point farther away, relying on time order.
-                    If (X_DistanceSec < NearestPointDistSec) Or (NearestPointDistSec = 0) Then
+                    ' The loop ends at the first point farther away, relying on time order.
+                    If (X_DistanceSec < NearestPointDistSec) Then
                         NearestPointTS = .Timestamp
                         NearestPointDistSec = X_DistanceSec
                     Else
@@ -346,6 +345,9 @@ Public Class clsTrendPen
 
             NewSingleLineOfText = "Database connection lost..."
             g.DrawString(NewSingleLineOfText, CommentFont, CommentBrush, StrngRct, EvMemo)
+            signallinepen.Dispose()
+            commenttextpen.Dispose()
+            EvMemo.Dispose()
             Exit Sub
         End If
 
@@ -384,7 +386,6 @@ Public Class clsTrendPen
                 iofApreviousCount += 1
                 Prev_TrendPoint_TS = ptrndt.Timestamp
             Next
-            signallinepen.Dispose()
         End If
 
         If PenType = tPenTypes.EventPen Then
@@ -443,6 +444,9 @@ Public Class clsTrendPen
                 End If
             Next
         End If
+        signallinepen.Dispose()
+        commenttextpen.Dispose()
+        EvMemo.Dispose()
     End Sub
 
     ''' <summary>
@@ -459,9 +463,12 @@ Public Class clsTrendPen
                 Try
                     NextReconnect = Now.AddSeconds(5)
                     DbCommand1.Connection.Open()
+                    DbConnectionIsDown = False
                 Catch ex As Exception
                     Exit Sub
                 End Try
+            Else
+                Exit Sub
             End If
         Else
             DbConnectionIsDown = False

@@ -312,6 +312,7 @@ Public Class usrProcessLayout
             colTempLabels = frmLayLabels.TempLabels
 
         End If
+        frmLayLabels.Dispose()
 
     End Sub
 
