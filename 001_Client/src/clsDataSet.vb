@@ -111,6 +111,8 @@ Public Class clsDataSet
             Try
                 GlobalsCommon.DbReader1 = GlobalsCommon.DbCommand1.ExecuteReader
             Catch ex As Exception
+                arrDataPoints.Clear()
+                arrRetrievedPensList.Clear()
                 GlobalsCommon.DbReader1.Close()
                 Return arrReturnValue
             End Try
