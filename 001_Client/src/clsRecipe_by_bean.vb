@@ -167,10 +167,10 @@ Public Class clsRecipe_by_bean
             g.DrawLine(AxisPen, ValueX, ValueY, ValueX, ValueY + 5)
             LabelRectangle.X = ValueX - 20
             LabelRectangle.Y = ValueY + 15
-            ' Example: X_axis_Max 1200 with 5 ticks puts labels every 300 s, "5:00" apart. Only
-            ' the Minutes and Seconds fields are shown, so an hour or more loses its hours.
+            ' Example: X_axis_Max 1200 with 5 ticks puts labels every 300 s, "5:00" apart. An
+            ' hour or more counts on in minutes, so 4200 s shows as "70:00".
             Tix = New TimeSpan(0, 0, CInt(Tick * (X_axis_Max / (X_NrOfTicks - 1))))
-            RetMin = Tix.Minutes
+            RetMin = CInt(Math.Floor(Tix.TotalMinutes))
             Tix = New TimeSpan(0, 0, CInt(Tick * (X_axis_Max / (X_NrOfTicks - 1))))
             RetSec = Tix.Seconds
             strTime = CStr(RetMin) & ":" & RetSec.ToString("d02")
