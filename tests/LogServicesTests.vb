@@ -51,6 +51,7 @@ Public Class RealtimeTests
         Try
             Assert.Equal(clsRealtimeClient.TransactionResult.Success, Client.Connect("127.0.0.1", 20, 2000, 1, NextPort, Details))
             Assert.Equal("181.5", RunJob(Client, JobTypeNr.Source2_ReadPlcValues, "Coffee1.simatic", {"2"})(0))
+            Assert.Equal({"-1", "181.5"}, RunJob(Client, JobTypeNr.Source2_ReadPlcValues, "Coffee1.simatic", {"9", "2"}))
             Assert.Equal("dll_not_registered", RunJob(Client, JobTypeNr.Source3_WritePlcValues, "Coffee2.simatic", {"4"}, {"200"})(0))
             RunJob(Client, JobTypeNr.Source3_WritePlcValues, "Coffee1.simatic", {"4"}, {"200"})
             Assert.Equal("200", Tags(0, 4).NewValue)
@@ -67,12 +68,15 @@ Public Class RealtimeTests
     End Sub
 
     <Fact>
-    Public Sub ClientPastMaxNrOfClientsIsRefused()
+    Public Sub ClientPastMaxNrOfClientsIsRefused_ARequestWithAFieldMissingIsNotRecognized()
         TakeFreePort()
         Dim Server As New clsRealtimeServer(1, NextPort)
         Try
             Dim First As New TcpClient("127.0.0.1", NextPort)
-            Threading.Thread.Sleep(300)
+            First.GetStream.Write(Text.Encoding.ASCII.GetBytes("000000016#1#7#5#"), 0, 16)
+            Dim Reply(29) As Byte
+            First.GetStream.Read(Reply, 0, 30)
+            Assert.Equal("000000030#error not recognized", Text.Encoding.ASCII.GetString(Reply))
             Dim Second As New TcpClient("127.0.0.1", NextPort)
             Second.ReceiveTimeout = 3000
             Dim Buffer(10) As Byte
@@ -81,6 +85,39 @@ Public Class RealtimeTests
             First.Close()
         Finally
             Server.Terminate()
+        End Try
+    End Sub
+
+    ''' <summary>A Server's reply may come in several parts, and be longer than the buffer.</summary>
+    <Fact>
+    Public Sub ClientReadsAReplyThatComesInParts()
+        TakeFreePort()
+        Dim Listener As New TcpListener(Net.IPAddress.Loopback, NextPort)
+        Listener.Start()
+        Dim Fake As New Threading.Thread(
+            Sub()
+                Dim Socket As Socket = Listener.AcceptSocket
+                Dim Buffer(4096) As Byte
+                Do
+                    ' header#1#id#type#resource#items#: the resource gives the length of the answer
+                    Dim Request() As String = Text.Encoding.ASCII.GetString(Buffer, 0, Socket.Receive(Buffer)).Split("#"c)
+                    Dim Body As String = "1#" & Request(2) & "#" & Request(3) & "#1;" & New String("x"c, Val(Request(4))) & ";#"
+                    Dim Reply() As Byte = Text.Encoding.ASCII.GetBytes((Body.Length + 10).ToString("D09") & "#" & Body)
+                    If Request(4) = "" Then Socket.Send(Reply) : Continue Do
+                    Socket.Send(Reply, 20, SocketFlags.None)
+                    Threading.Thread.Sleep(200)
+                    Socket.Send(Reply, 20, Reply.Length - 20, SocketFlags.None)
+                Loop
+            End Sub) With {.IsBackground = True}
+        Fake.Start()
+        Dim Client As New clsRealtimeClient
+        Try
+            Assert.Equal(clsRealtimeClient.TransactionResult.Success, Client.Connect("127.0.0.1", 20, 2000, 1, NextPort, ""))
+            Assert.Equal(3, RunJob(Client, JobTypeNr.Source4_ReadDongleInfo, "3")(0).Length)
+            Assert.Equal(5000, RunJob(Client, JobTypeNr.Source4_ReadDongleInfo, "5000")(0).Length)
+        Finally
+            Client.ClientStopRequest = True
+            Listener.Stop()
         End Try
     End Sub
 End Class

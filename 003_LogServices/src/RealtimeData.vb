@@ -167,6 +167,7 @@ Public Module RealtimeData
                     RTClient = New System.Net.Sockets.TcpClient
                 End If
                 RTClient.Connect(HostnameServer, PortNumber)
+                RTClient.ReceiveTimeout = mTimeout
 
                 'send a local job to test the connectivity, posted before the protocol thread
                 'starts, which would otherwise post its own ping on the same job at the same time
@@ -282,7 +283,16 @@ ConsiderNextLoop:
                     Loop
 
                     If RTClient.GetStream.DataAvailable Then
-                        NumberOfBytesRecv = RTClient.GetStream.Read(PlcRcvBuffer, 0, BYTE_BUFFERSIZE)
+                        'a reply may come in several parts: read its header, then as many bytes as it gives
+                        NumberOfBytesRecv = 0
+                        TotalBytesRecvd = 10
+                        Do While NumberOfBytesRecv < TotalBytesRecvd
+                            If TotalBytesRecvd > PlcRcvBuffer.Length Then ReDim Preserve PlcRcvBuffer(TotalBytesRecvd)
+                            i = RTClient.GetStream.Read(PlcRcvBuffer, NumberOfBytesRecv, TotalBytesRecvd - NumberOfBytesRecv)
+                            If i = 0 Then Exit Do
+                            NumberOfBytesRecv += i
+                            If NumberOfBytesRecv = 10 Then TotalBytesRecvd = Math.Max(10, Val(System.Text.Encoding.GetEncoding(28591).GetString(PlcRcvBuffer, 0, 9)))
+                        Loop
                         ReceivedAnswer = System.Text.Encoding.GetEncoding(28591).GetString(PlcRcvBuffer, 0, NumberOfBytesRecv)
 
                         'check for valid answer
@@ -337,6 +347,7 @@ CloseThisServerJob:
         End Sub
 
         Public Sub CloseSocket()
+            If Not IsNothing(RTClient) Then RTClient.Close()
             RTClient = Nothing
         End Sub
 
@@ -351,6 +362,9 @@ CloseThisServerJob:
             Loop While SendDuration.TotalMilliseconds < 1000 And Not LocalJob.IsDone
             If LocalJob.IsDone Then
                 IsConnected = False
+                LogOff = TransactionResult.Success
+            Else
+                LogOff = TransactionResult.Timeout
             End If
             Thread.Sleep(100)
 
@@ -415,11 +429,12 @@ CloseThisServerJob:
                         ThreadStart = AddressOf ProcessRequest
                         ThisThread = New System.Threading.Thread(ThreadStart)
                         ThisThread.Start()
-                        ClientCount += 1
+                        Interlocked.Increment(ClientCount)
                         RaiseEvent LoginLogoff(ClientCount)
                     Else
                         RemoteSocket = TcpListener.AcceptSocket()
                         RemoteSocket.Shutdown(Net.Sockets.SocketShutdown.Both)
+                        RemoteSocket.Close()
                     End If
                 End If
                 Thread.Sleep(100)
@@ -508,9 +523,7 @@ CloseThisServerJob:
                             SigDOValue = "-1;"
                             Ready_To_Read = False
                             If Not IsNothing(DLL_TAG_LIST) Then
-                                If iType < 0 Or iType > DLL_TAG_LIST.GetUpperBound(0) Then Exit For
-                                If CDbl(SigDOID) < 1 Or CDbl(SigDOID) > DLL_TAG_LIST.GetUpperBound(1) Then Exit For
-                                SigDOValue = DLL_TAG_LIST(iType, CInt(SigDOID)).CurrentValue & ";"
+                                If iType >= 0 And iType <= DLL_TAG_LIST.GetUpperBound(0) And CDbl(SigDOID) >= 1 And CDbl(SigDOID) <= DLL_TAG_LIST.GetUpperBound(1) Then SigDOValue = DLL_TAG_LIST(iType, CInt(SigDOID)).CurrentValue & ";"
                                 Ready_To_Read = True
                             End If
                             If Not Ready_To_Read Then SigDOValue = "dll_not_registered;"
@@ -633,7 +646,11 @@ CloseThisServerJob:
                             TotalBytesRecvd = Val(ReceivedAnswer.Substring(0, 9))
                             If TotalBytesRecvd = NumberOfBytesRecv Then 'whole message has been received
                                 ReceivedAnswer = ReceivedAnswer.Substring(10, TotalBytesRecvd - 10)
-                                Message = Execute_RT_ServerJob(ReceivedAnswer, Logout)
+                                Try
+                                    Message = Execute_RT_ServerJob(ReceivedAnswer, Logout)
+                                Catch ex As Exception
+                                    'a malformed request stays not recognized
+                                End Try
                             End If
                         End If
                     End If
@@ -647,7 +664,7 @@ CloseThisServerJob:
                 End If
             Loop
 
-            ClientCount -= 1
+            Interlocked.Decrement(ClientCount)
             RaiseEvent LoginLogoff(ClientCount)
             NewSocket.Shutdown(Net.Sockets.SocketShutdown.Both)
             NewSocket.Close()

@@ -50,7 +50,7 @@ Public Module RegistryAccess
         RK = Registry.CurrentUser.OpenSubKey(subkey, True)
         OpenAndCreateIfNotExist = False
         If RK Is Nothing Then
-            Registry.CurrentUser.CreateSubKey(subkey, RegistryKeyPermissionCheck.ReadWriteSubTree)
+            Registry.CurrentUser.CreateSubKey(subkey, RegistryKeyPermissionCheck.ReadWriteSubTree).Close()
             RK = Registry.CurrentUser.OpenSubKey(subkey, True)
             Return True 'returns true if had to create
         End If
