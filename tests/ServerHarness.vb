@@ -70,7 +70,8 @@ Public Module ServerHarness
 
     ''' <summary>
     ''' Shows the Server's frmMain (its default instance, which the loggers read) with a new
-    ''' working folder, behind the licence check; Admin stands for admin=true.
+    ''' working folder, behind the licence check; Admin stands for admin=true, whose login is
+    ''' given the settings password.
     ''' </summary>
     Public Function StartBehindLicence(Optional ByVal Admin As Boolean = False) As frmMain
         NewWorkFolder()
@@ -98,7 +99,17 @@ Public Module ServerHarness
         End If
         Main.GetType.GetProperty("RealtimeServer", Flags).SetValue(Main, New RealtimeData.clsRealtimeServer(MaxNrOfClients, RealtimeServerPort), Nothing)
         If DbConnectionOpen Then CallPrivate(Main, "EnableAuthorisation")
-        If Admin Then CType(GetPrivate(Main, "LoginForm"), LoginForm).CurrentAccessLevel = Common.tAccessLevel.fulladmin
+        If Admin Then
+            Dim Login As LoginForm = GetPrivate(Main, "LoginForm")
+            Dim Typist As New Timer With {.Interval = 100, .Enabled = True}
+            AddHandler Typist.Tick, Sub()
+                                        If Not Login.Visible Then Exit Sub
+                                        Typist.Dispose()
+                                        Login.TextBox_Password.Text = SettingsPassword
+                                        Login.Button_OK.PerformClick()
+                                    End Sub
+            CallPrivate(Main, "MenuItem_Login_Click", Nothing, Nothing)
+        End If
         Main.GetType.GetField("NoLogOff", Flags).SetValue(Main, True)
         Main.Tmr_DongleRead.Enabled = True
         CallPrivate(Main, "SetServerModus", ServerModi.Run_Online)

@@ -55,6 +55,21 @@ Public Class ServerJobsTests
             ServerHarness.Stop_(Main)
         End Try
         Assert.False(DbConnectionOpen)
+
+        ' A working database that fails to open (SQLite takes no path over 512 bytes): after the
+        ' message the window still comes up, without tabs.
+        ServerHarness.ConfigureRoasters({})
+        Dim Top As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & New String("d"c, 200))
+        Dim Deep As String = Path.Combine(Top, New String("e"c, 250), New String("f"c, 100)) & Path.DirectorySeparatorChar
+        AddHandler Server.My.MyProject.Forms.frmMain.Load, Sub() DatabaseDefs.DbDstFolder = Deep
+        WithDialogs(Sub() Main = ServerHarness.StartBehindLicence(), Sub(F) F.Close())
+        Try
+            Assert.False(DbConnectionOpen)
+            Assert.Equal(0, Main.TabControl1.TabPages.Count)
+        Finally
+            ServerHarness.Stop_(Main)
+            Directory.Delete(Top, True)
+        End Try
     End Sub
 
     ''' <summary>S2: the shipped database replaces the working one when its write time changes.</summary>
@@ -189,7 +204,8 @@ Public Class ServerJobsTests
         End Try
         Main = ServerHarness.StartBehindLicence(Admin:=True)
         Try
-            Assert.Equal(Common.tAccessLevel.fulladmin, CType(ServerHarness.GetPrivate(Main, "LoginForm"), LoginForm).CurrentAccessLevel)
+            ' admin=true asks for the password: the settings password gives its level.
+            Assert.Equal(0, CInt(CType(ServerHarness.GetPrivate(Main, "LoginForm"), LoginForm).CurrentAccessLevel))
             Assert.True(Main.MenuItem_Mode.Enabled And Main.MenuItem_Extra.Enabled)
         Finally
             ServerHarness.Stop_(Main)

@@ -90,6 +90,15 @@ Public Class ServerLinkTests
             Assert.StartsWith("Online:", Link.ListView1.Items(0).SubItems(2).Text)
             Assert.Equal("Offline", Link.ListView1.Items(1).SubItems(2).Text)
 
+            ' A failed read leaves roaster 1 offline, and each reconnect opens its link again: the
+            ' driver's handles do not pile up, and another link still opens.
+            For N As Integer = 1 To 20
+                Roaster1.isConnected = 0
+                Link.Connect()
+            Next
+            Assert.True(Plc.OpenTcpIp_S71200())
+            Plc.Disconnect()
+
             ' Once the second PLC answers (here at 127.0.0.1), the reconnect timer connects it.
             Link.TimerReconnect.Interval = 100
             Roaster2.IP_Address = "127.0.0.1"
@@ -105,11 +114,11 @@ Public Class ServerLinkTests
         Assert.Equal(65535US, frmConnect_Simatic.Int16_To_UShort(-1, Overflow))
         Assert.Equal(&H8000US, frmConnect_Simatic.Int16_To_UShort(-32768, Overflow))
         Assert.False(Overflow)
-        Assert.Equal(0US, frmConnect_Simatic.Int16_To_UShort(32767, Overflow))
+        Assert.Equal(0US, frmConnect_Simatic.Int16_To_UShort(32768, Overflow))
         Assert.True(Overflow)
         Overflow = False
         Assert.Equal(&HFFFFFFFFUI, frmConnect_Simatic.Int32_To_UInteger(-1, Overflow))
-        Assert.Equal(0UI, frmConnect_Simatic.Int32_To_UInteger(&H7FFFFFFF, Overflow))
+        Assert.Equal(0UI, frmConnect_Simatic.Int32_To_UInteger(&H80000000L, Overflow))
         Assert.True(Overflow)
 
         Assert.Equal(&H200US, frmConnect_Simatic.S5_Time_To_UShort("S5T#2s"))
@@ -140,6 +149,14 @@ Public Class ServerLinkTests
         Assert.Equal("14", Comm.SimaticSymbol_ToValue("DB2.DBD24"))
         Assert.Equal("-999", Comm.SimaticSymbol_ToValue("MW10"))
         Assert.Equal("-999", Comm.SimaticSymbol_ToValue(Nothing))
+
+        ' With ten roasters, a symbol of roaster 10 reads roaster 10's buffer, not roaster 1's.
+        ServerHarness.ConfigureRoasters(Enumerable.Repeat(tCpuType.S7_1200, 10).ToArray)
+        Using Link As New frmConnect_Simatic
+            CType(Link.RoasterModules(9), frmConnect_Simatic.clsSimaticCom).Buffer(15) = 10
+            Assert.Equal("10", Link.GetValueBySymbol("Coffee10.DB2.DBW14"))
+            Assert.Equal("0", Link.GetValueBySymbol("Coffee1.DB2.DBW14"))
+        End Using
     End Sub
 
     <Fact>
@@ -193,7 +210,11 @@ Public Class ServerLinkTests
 
     <Fact>
     Public Sub MoellerSymbols_DecodeEachMerkerType_OfTheRoasterNamedInThem()
-        ServerHarness.ConfigureRoasters({tCpuType.Moeller_ME})
+        ' Roaster 10, a Moeller too, is never read (another address): its merkers stay 0.
+        ServerHarness.ConfigureRoasters({tCpuType.Moeller_ME}.Concat(Enumerable.Repeat(tCpuType.S7_1200, 8)).Concat({tCpuType.Moeller_ME}).ToArray)
+        For N As Integer = 2 To 10
+            SetIpAddress(N, OtherAddress)
+        Next
         Dim Main As frmMain = Start()
         Try
             ' Merkers outside the taglist's (bytes 15 to 58, bits 1 to 64), written by another link.
@@ -213,6 +234,7 @@ Public Class ServerLinkTests
             Assert.Equal("False", Link.GetValueBySymbol("Coffee1.M72"))
             Assert.Equal("-999", Link.GetValueBySymbol("Coffee1.X7"))
             Assert.Equal("-1", Link.GetValueBySymbol("Coffee2.MW10"))
+            Assert.Equal("0", Link.GetValueBySymbol("Coffee10.MB90"))
         Finally
             StopWithLinks(Main)
         End Try

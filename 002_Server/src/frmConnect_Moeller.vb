@@ -105,9 +105,9 @@ Public Class frmConnect_Moeller
     Public Function GetValueBySymbol(Symbol As String) As String
         GetValueBySymbol = "-1"
         For Each Roaster As clsEasyCom In RoasterModules
-            ' The first roaster whose name appears anywhere in the symbol wins. "-1" is returned
-            ' when none matches.
-            If Symbol.ToLower.Contains(Roaster.DeviceName.ToLower) Then
+            ' The first roaster whose name and "." appear anywhere in the symbol wins, so
+            ' "Coffee10.MB23" is roaster 10's, not roaster 1's. "-1" is returned when none matches.
+            If Symbol.ToLower.Contains(Roaster.DeviceName.ToLower & ".") Then
                 GetValueBySymbol = Roaster.MoellerSymbol_ToValue(Symbol)
                 Exit For
             End If
@@ -202,11 +202,11 @@ Public Class frmConnect_Moeller
             If IsConnected Then
                 For i = 0 To 85
                     ' A tag with a pending value is written and not read back on this call. Its
-                    ' CurrentValue changes only on a later call. If the write throws, NewValue
-                    ' stays set and the write is tried again.
+                    ' CurrentValue changes only on a later call. If the write throws or the PLC
+                    ' refuses it, NewValue stays set and the write is tried again.
                     If Not IsNothing(frmMain.DLL_TAGS(DeviceID - 1, i).NewValue) Then
                         Value_ToMoellerSymbol(frmMain.DLL_TAGS(DeviceID - 1, i).Moeller_Address, frmMain.DLL_TAGS(DeviceID - 1, i).NewValue)
-                        frmMain.DLL_TAGS(DeviceID - 1, i).NewValue = Nothing
+                        If ComError = 0 Then frmMain.DLL_TAGS(DeviceID - 1, i).NewValue = Nothing
                     Else
                         frmMain.DLL_TAGS(DeviceID - 1, i).LastUpdate = Now
                         ' The leading "." lets an address such as "MW10" match the ".MW" search in
@@ -309,13 +309,13 @@ Public Class frmConnect_Moeller
                 Bytebuffer = BitConverter.GetBytes(Convert.ToInt32(NewValue))
                 ' Uses the same DWORD-to-byte mapping and BitConverter byte order as
                 ' DINT_From_bytes, so a written value reads back unchanged.
-                easyCOM.MC_Write_Object_Value(ComHandle, NET_ID, WRITE_BYTES, (MerkerRef - 1) * 4 + 1, 4, Bytebuffer(0))
+                ComError = easyCOM.MC_Write_Object_Value(ComHandle, NET_ID, WRITE_BYTES, (MerkerRef - 1) * 4 + 1, 4, Bytebuffer(0))
             Else
                 Position = Symbol.LastIndexOf(".MW")
                 If Position >= 0 Then
                     MerkerRef = Symbol.Remove(0, Position + 3)
                     Bytebuffer = BitConverter.GetBytes(Convert.ToInt16(NewValue))
-                    easyCOM.MC_Write_Object_Value(ComHandle, NET_ID, WRITE_BYTES, (MerkerRef - 1) * 2 + 1, 2, Bytebuffer(0))
+                    ComError = easyCOM.MC_Write_Object_Value(ComHandle, NET_ID, WRITE_BYTES, (MerkerRef - 1) * 2 + 1, 2, Bytebuffer(0))
                 Else
                     Position = Symbol.LastIndexOf(".MB")
                     If Position >= 0 Then
@@ -323,7 +323,7 @@ Public Class frmConnect_Moeller
                         Bytebuffer(0) = CByte(NewValue)
                         ' The byte is written at its absolute number, whereas the read buffer is
                         ' offset by 15. CByte throws for values outside 0 to 255.
-                        easyCOM.MC_Write_Object_Value(ComHandle, NET_ID, WRITE_BYTES, MerkerRef, 1, Bytebuffer(0))
+                        ComError = easyCOM.MC_Write_Object_Value(ComHandle, NET_ID, WRITE_BYTES, MerkerRef, 1, Bytebuffer(0))
                     Else
                         Position = Symbol.LastIndexOf(".M")
                         If Position >= 0 Then
@@ -335,7 +335,7 @@ Public Class frmConnect_Moeller
                             Else
                                 Bytebuffer(0) = 0
                             End If
-                            easyCOM.MC_Write_Object_Value(ComHandle, NET_ID, WRITE_BITS, MerkerRef, 1, Bytebuffer(0))
+                            ComError = easyCOM.MC_Write_Object_Value(ComHandle, NET_ID, WRITE_BITS, MerkerRef, 1, Bytebuffer(0))
                         Else
                             'error address
                             'error unknown type

@@ -110,6 +110,8 @@ Public Class frmConnect_Simatic
         For Each Comm As clsSimaticCom In Me.RoasterModules
             If Not Comm.isConnected Then
 
+                ' A link that a failed read left open is closed before it is opened again.
+                Comm.Disconnect()
                 Select Case Comm.ConnectionType
                     Case tConnectionType.Ethernet
                         If Comm.CpuType = tCpuType.Simatic300 Then
@@ -155,14 +157,14 @@ Public Class frmConnect_Simatic
 
     ''' <summary>
     ''' Returns "-1" when no roaster name occurs in the symbol. Matching is a case-insensitive
-    ''' substring test and the first hit wins. So "Coffee1" also matches a symbol containing
-    ''' "Coffee10" when roaster 1 comes first.
+    ''' substring test of the name and the "." after it, and the first hit wins. So "Coffee1."
+    ''' does not match a symbol containing "Coffee10.".
     ''' </summary>
     Public Function GetValueBySymbol(ByVal Symbol As String) As String
         Dim ReturnValue As String = "-1"
 
         For Each SimaticComm As clsSimaticCom In Me.RoasterModules
-            If Symbol.ToLower.Contains(SimaticComm.DeviceName.ToLower) Then
+            If Symbol.ToLower.Contains(SimaticComm.DeviceName.ToLower & ".") Then
                 ReturnValue = SimaticComm.SimaticSymbol_ToValue(Symbol)
                 Exit For
             End If
@@ -208,14 +210,13 @@ Public Class frmConnect_Simatic
 #Region "Simatic S5 support functions"
     ''' <summary>
     ''' Negative values map to their 16-bit two's complement. Hex(-1) is "FFFFFFFF", and its last
-    ''' four digits give 65535; -32768 gives &amp;H8000. The upper test is &lt; 32767, so 32767
-    ''' itself returns 0 with Overflow set. Overflow is only ever set to True, so callers must start
-    ''' it at False.
+    ''' four digits give 65535; -32768 gives &amp;H8000. Above 32767 it returns 0 with Overflow set.
+    ''' Overflow is only ever set to True, so callers must start it at False.
     ''' </summary>
     <CLSCompliant(False)> Public Shared Function Int16_To_UShort(ByVal value As Integer, ByRef Overflow As Boolean) As UInt16
         If value >= -32768 And value < 0 Then
             Return Convert.ToUInt16(Hex(value).Substring(4, 4), &H10)
-        ElseIf value >= 0 And value < 32767 Then
+        ElseIf value >= 0 And value <= 32767 Then
             Return CUShort(value)
         Else
             Overflow = True
@@ -225,12 +226,12 @@ Public Class frmConnect_Simatic
 
     ''' <summary>
     ''' This works like the 16-bit version. Hex of a negative Long has 16 digits and the last eight
-    ''' are kept, so -1 gives &amp;HFFFFFFFF. &amp;H7FFFFFFF itself returns 0 with Overflow set.
+    ''' are kept, so -1 gives &amp;HFFFFFFFF. Above &amp;H7FFFFFFF it returns 0 with Overflow set.
     ''' </summary>
     <CLSCompliant(False)> Public Shared Function Int32_To_UInteger(ByVal value As Long, ByRef Overflow As Boolean) As UInteger
         If value >= -2147483648 And value < 0 Then
             Return Convert.ToUInt32(Hex(value).Substring(8, 8), &H10)
-        ElseIf value >= 0 And value < &H7FFFFFFF Then
+        ElseIf value >= 0 And value <= &H7FFFFFFF Then
             Return CUInt(value)
         Else
             Overflow = True
@@ -615,12 +616,13 @@ Public Class frmConnect_Simatic
                 If isConnected Then
                     If CpuType = tCpuType.Simatic300 Then
                         ' A row with a pending NewValue is written instead of read in this tick,
-                        ' so its CurrentValue catches up one tick later, 500 ms on. Written values
+                        ' so its CurrentValue catches up one tick later, 500 ms on; a write the PLC
+                        ' refuses keeps NewValue for the next tick. Written values
                         ' are not scaled by the ratio, so NewValue must already be in PLC units.
                         For RowNr As Integer = 0 To 85
                             If Not IsNothing(frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).NewValue) Then
                                 Value_ToSimaticSymbol(frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).S7_300_Address, frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).NewValue)
-                                frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).NewValue = Nothing
+                                If Ret_Value Then frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).NewValue = Nothing
                             Else
                                 frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).LastUpdate = Now
 
@@ -637,7 +639,7 @@ Public Class frmConnect_Simatic
                             For RowNr As Integer = 0 To 85
                                 If Not IsNothing(frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).NewValue) Then
                                     Value_ToSimaticSymbol(frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).S7_1200_Address, frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).NewValue)
-                                    frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).NewValue = Nothing
+                                    If Ret_Value Then frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).NewValue = Nothing
                                 Else
                                     frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).LastUpdate = Now
 
@@ -757,11 +759,11 @@ Public Class frmConnect_Simatic
 
             Dim Integer2Buffer(0) As UShort
             Dim Overflow As Boolean
-            ' A value outside -32768..32766 comes back as 0 with Overflow set, and that 0 is what
+            ' A value outside -32768..32767 comes back as 0 with Overflow set, and that 0 is what
             ' gets written.
             Integer2Buffer(0) = Int16_To_UShort(NewValue, Overflow)
 
-            ComDrvS7_Declare_VB2008.MPI6_WriteWord(MPIHandle, DbTarget, DbOffset, Integer2Buffer(0), 1, DbNr, WrittenBytes)
+            Ret_Value = ComDrvS7_Declare_VB2008.MPI6_WriteWord(MPIHandle, DbTarget, DbOffset, Integer2Buffer(0), 1, DbNr, WrittenBytes)
         End Sub
 
         Private Sub WriteByteToDb(ByVal DbOffset As Integer, ByVal NewValue As Integer)
@@ -773,7 +775,7 @@ Public Class frmConnect_Simatic
             Integer2Buffer(0) = CByte(NewValue)
 
 
-            ComDrvS7_Declare_VB2008.MPI6_WriteByte(MPIHandle, DbTarget, DbOffset, Integer2Buffer(0), 1, DbNr, WrittenBytes)
+            Ret_Value = ComDrvS7_Declare_VB2008.MPI6_WriteByte(MPIHandle, DbTarget, DbOffset, Integer2Buffer(0), 1, DbNr, WrittenBytes)
         End Sub
 
     End Class
