@@ -219,23 +219,23 @@ Public Class frmMain
         ReDim DLL_TAGS(Count - 1, MaxTagId)
 
         If DbConnectionOpen Then
-            DbCommand1.CommandText = "SELECT mpt_tag_id,mpt_tagname,moeller_address,moeller_eng_ratio,s7_300_address,s7_300_eng_ratio,s7_1200_address,s7_1200_eng_ratio FROM taglist ORDER BY mpt_tag_id"
-            reader = DbCommand1.ExecuteReader()
-            Do While reader.Read
-                For I As Integer = 0 To Count - 1
-                    Dim MPTTAG_ID As Int32 = reader.GetInt32(0)
-                    DLL_TAGS(I, MPTTAG_ID).MPT_Tagname = reader.GetString(1)
-                    DLL_TAGS(I, MPTTAG_ID).Moeller_Address = reader.GetString(2)
-                    DLL_TAGS(I, MPTTAG_ID).Moeller_eng_ratio = CSng(reader.GetDouble(3))
-                    DLL_TAGS(I, MPTTAG_ID).S7_300_Address = reader.GetString(4)
-                    DLL_TAGS(I, MPTTAG_ID).S7_300_eng_ratio = CSng(reader.GetDouble(5))
-                    DLL_TAGS(I, MPTTAG_ID).S7_1200_Address = reader.GetString(6)
-                    DLL_TAGS(I, MPTTAG_ID).S7_1200_eng_ratio = CSng(reader.GetDouble(7))
-                    DLL_TAGS(I, MPTTAG_ID).CurrentValue = -999
-                    DLL_TAGS(I, MPTTAG_ID).NewValue = Nothing
-                Next
-            Loop
-            reader.Close()
+        DbCommand1.CommandText = "SELECT mpt_tag_id,mpt_tagname,moeller_address,moeller_eng_ratio,s7_300_address,s7_300_eng_ratio,s7_1200_address,s7_1200_eng_ratio FROM taglist ORDER BY mpt_tag_id"
+        reader = DbCommand1.ExecuteReader()
+        Do While reader.Read
+            For I As Integer = 0 To Count - 1
+                Dim MPTTAG_ID As Int32 = reader.GetInt32(0)
+                DLL_TAGS(I, MPTTAG_ID).MPT_Tagname = reader.GetString(1)
+                DLL_TAGS(I, MPTTAG_ID).Moeller_Address = reader.GetString(2)
+                DLL_TAGS(I, MPTTAG_ID).Moeller_eng_ratio = CSng(reader.GetDouble(3))
+                DLL_TAGS(I, MPTTAG_ID).S7_300_Address = reader.GetString(4)
+                DLL_TAGS(I, MPTTAG_ID).S7_300_eng_ratio = CSng(reader.GetDouble(5))
+                DLL_TAGS(I, MPTTAG_ID).S7_1200_Address = reader.GetString(6)
+                DLL_TAGS(I, MPTTAG_ID).S7_1200_eng_ratio = CSng(reader.GetDouble(7))
+                DLL_TAGS(I, MPTTAG_ID).CurrentValue = -999
+                DLL_TAGS(I, MPTTAG_ID).NewValue = Nothing
+            Next
+        Loop
+        reader.Close()
         End If
 
         RealtimeServer.Register_DLL_TAGS_Source(DLL_TAGS)
