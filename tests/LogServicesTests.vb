@@ -125,7 +125,8 @@ End Class
 Public Class LibraryRuleTests
     <Fact>
     Public Sub DeviceTableQueryReadsRoastersAndWritesDefaults()
-        ' Roaster7 is used by no other test, so its key is new and gets the defaults.
+        ' Roaster7's key is made new (a ten-roaster test writes one), so it gets the defaults.
+        Registry.CurrentUser.DeleteSubKeyTree(RegistryAccess.REGKEY_OPC_SETTINGS & "\\Roaster7", False)
         RegistryAccess.NrOfRoasters = 7
         Dim RK As RegistryKey = Nothing
         RegistryAccess.OpenAndCreateIfNotExist(RK, RegistryAccess.REGKEY_OPC_SETTINGS & "\\Roaster2")
