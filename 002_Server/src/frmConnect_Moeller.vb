@@ -32,7 +32,7 @@ Public Class frmConnect_Moeller
                 ' Only these two CPU types get a module and a list row. This keeps
                 ' RoasterModules(i) and ListView1.Items(i) aligned, which the refresh tick relies
                 ' on.
-                If CPU_Type = Common.tCpuType.PLC_Moeller_en71 Or CPU_Type = Common.tCpuType.PLC_Moeller_W15210 Then
+                If CPU_Type = Common.tCpuType.Moeller_ME Or CPU_Type = Common.tCpuType.Moeller_NT Then
                     NewEN71 = New clsEasyCom()
                     NewEN71.IP_Address = MyReg.GetValue("IP address")
                     Dim tmp As String = MyReg.GetValue("Comport").ToString()

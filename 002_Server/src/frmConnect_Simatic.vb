@@ -35,7 +35,7 @@ Public Class frmConnect_Simatic
 
                 Dim CpuType As tCpuType = CInt(reg_Roaster.GetValue("CPU type"))
 
-                If CpuType = tCpuType.Simatic300 Or CpuType = tCpuType.Siemens1200 Then
+                If CpuType = tCpuType.S7_300 Or CpuType = tCpuType.S7_1200 Then
                     '-----------------------------------------------------------------------------------------------
                     '   SIMATIC COMMUNICATION
                     '-----------------------------------------------------------------------------------------------
@@ -114,10 +114,10 @@ Public Class frmConnect_Simatic
                 Comm.Disconnect()
                 Select Case Comm.ConnectionType
                     Case tConnectionType.Ethernet
-                        If Comm.CpuType = tCpuType.Simatic300 Then
+                        If Comm.CpuType = tCpuType.S7_300 Then
                             Comm.OpenTcpIp()
                         Else
-                            If Comm.CpuType = tCpuType.Siemens1200 Then
+                            If Comm.CpuType = tCpuType.S7_1200 Then
                                 Comm.OpenTcpIp_S71200()
                             End If
                         End If
@@ -566,10 +566,10 @@ Public Class frmConnect_Simatic
 
         Public Function Connect() As Boolean
 
-            If Me.CpuType = tCpuType.Simatic300 Then
+            If Me.CpuType = tCpuType.S7_300 Then
                 Ret_Value = ComDrvS7_Declare_VB2008.MPI6_ConnectToPLC(MPIHandle, CByte(MPI_Adr_PLC), ComDrvS7_Error)
             Else
-                If Me.CpuType = tCpuType.Siemens1200 Then
+                If Me.CpuType = tCpuType.S7_1200 Then
                     ' The S7-1200 connects with the fixed address 1. MPI_Adr_PLC is used only for
                     ' the S7-300.
                     Ret_Value = ComDrvS7_Declare_VB2008.MPI6_ConnectToPLC(MPIHandle, CByte(1), ComDrvS7_Error)
@@ -614,7 +614,7 @@ Public Class frmConnect_Simatic
                 End If
 
                 If isConnected Then
-                    If CpuType = tCpuType.Simatic300 Then
+                    If CpuType = tCpuType.S7_300 Then
                         ' A row with a pending NewValue is written instead of read in this tick,
                         ' so its CurrentValue catches up one tick later, 500 ms on; a write the PLC
                         ' refuses keeps NewValue for the next tick. Written values
@@ -635,7 +635,7 @@ Public Class frmConnect_Simatic
                             End If
                         Next
                     Else
-                        If Me.CpuType = tCpuType.Siemens1200 Then
+                        If Me.CpuType = tCpuType.S7_1200 Then
                             For RowNr As Integer = 0 To 85
                                 If Not IsNothing(frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).NewValue) Then
                                     Value_ToSimaticSymbol(frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).S7_1200_Address, frmMain.DLL_TAGS(Me.DeviceID - 1, RowNr).NewValue)

@@ -22,13 +22,9 @@ Public Module Common
 
     Public Enum tCpuType As Integer
         Moeller_ME = 1
-        PLC_Moeller_en71 = 1
         Moeller_NT = 2
-        PLC_Moeller_W15210 = 2
         S7_300 = 3
-        Simatic300 = 3
         S7_1200 = 4
-        Siemens1200 = 4
     End Enum
 
     ''' <summary>
@@ -36,7 +32,6 @@ Public Module Common
     ''' PLC link (plc_ct*), which is what the device logger reads its tag values for.
     ''' </summary>
     Public Enum tConnectionType As Integer
-        Ethernet_TCP_IP = 1
         Ethernet = 1
         plc_ctDll = 1
         Serial = 2

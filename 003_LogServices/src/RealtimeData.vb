@@ -191,7 +191,7 @@ Public Module RealtimeData
                 End If
             Catch ex As Exception
                 IsConnected = False
-                ExceptionDetails = ex.Message.ToString
+                ExceptionDetails = ex.Message
                 Connect = TransactionResult.Exception
             End Try
         End Function
@@ -202,7 +202,6 @@ Public Module RealtimeData
             Dim NumberOfBytesRecv As Integer
             Dim i As Integer
             Dim TotalBytesRecvd As Integer
-            Dim h As String
             Dim JobCount As Integer
             Dim ReceivedAnswer As String
             Dim threadInstance As Thread
@@ -304,17 +303,17 @@ ConsiderNextLoop:
                                     If Not ReceivedAnswer.StartsWith("error") Then
                                         JobCount = ReceivedAnswer.Split("#")(0)
                                         For i = 0 To JobCount - 1
-                                            Dim JobID, DestinationID As String
+                                            Dim JobID, JobResult As String
                                             JobID = ""
                                             Message = ""
-                                            DestinationID = ""
+                                            JobResult = ""
                                             JobID = ReceivedAnswer.Split("#")(i * 3 + 1)
                                             Message = ReceivedAnswer.Split("#")(i * 3 + 2)
-                                            DestinationID = ReceivedAnswer.Split("#")(i * 3 + 3)
+                                            JobResult = ReceivedAnswer.Split("#")(i * 3 + 3)
                                             If IsNumeric(JobID) Then
                                                 For Each TheJob As RemoteJob In JobList
                                                     If CDbl(JobID) = TheJob.JobIdentifier Then
-                                                        TheJob.IncommingMessage = DestinationID
+                                                        TheJob.IncommingMessage = JobResult
                                                     End If
                                                 Next
                                             Else
@@ -453,9 +452,8 @@ CloseThisServerJob:
                                               ByRef Logout As Boolean) As String
             Dim NumberOfJobs As Integer
 
-            Dim RetVal As String = Cmd
-            If (RetVal.Split("#")(0)).Length > 0 Then
-                NumberOfJobs = CInt(RetVal.Split("#")(0))
+            If (Cmd.Split("#")(0)).Length > 0 Then
+                NumberOfJobs = CInt(Cmd.Split("#")(0))
             End If
 
             Dim JobAnswer As String = NumberOfJobs & "#"
@@ -465,19 +463,19 @@ CloseThisServerJob:
                 Dim JobType As String = ""
                 Dim ResourceName As String = ""
                 Dim NumberOfitems As String = ""
-                Dim Result As String = ""
+                Dim RequestItems As String = ""
 
-                JobIdentifier = RetVal.Split("#")(JobIterator * 4 + 1)
-                JobType = RetVal.Split("#")(JobIterator * 4 + 2)
-                ResourceName = RetVal.Split("#")(JobIterator * 4 + 3)
-                Result = RetVal.Split("#")(JobIterator * 4 + 4)
+                JobIdentifier = Cmd.Split("#")(JobIterator * 4 + 1)
+                JobType = Cmd.Split("#")(JobIterator * 4 + 2)
+                ResourceName = Cmd.Split("#")(JobIterator * 4 + 3)
+                RequestItems = Cmd.Split("#")(JobIterator * 4 + 4)
 
-                Dim iType As Integer
+                Dim DeviceRow As Integer
                 Dim iItem As Integer
-                Dim iZone As Integer
+                Dim DeviceID As Integer
                 If ResourceName.StartsWith("Coffee") Then
-                    iZone = CInt(ResourceName.Split(".")(0).Replace("Coffee", ""))
-                    iType = iZone - 1
+                    DeviceID = CInt(ResourceName.Split(".")(0).Replace("Coffee", ""))
+                    DeviceRow = DeviceID - 1
                 End If
 
                 'header echo
@@ -487,10 +485,10 @@ CloseThisServerJob:
                     Case JobTypeNr.Source1_LiveTrendValues
                         Dim NrOfTrenders, TrenderID As Integer
                         Dim TrenderValues As String
-                        NrOfTrenders = Result.Split(";")(0)
+                        NrOfTrenders = RequestItems.Split(";")(0)
                         ListWithResults = NrOfTrenders.ToString & ";"
                         For iItem = 0 To NrOfTrenders - 1
-                            TrenderID = Result.Split(";")(iItem * 2 + 1)
+                            TrenderID = RequestItems.Split(";")(iItem * 2 + 1)
                             TrenderValues = ""
                             For Each _MyTrend As Trender In Trender.colTrenders
                                 If _MyTrend.Id = TrenderID Then
@@ -513,17 +511,17 @@ CloseThisServerJob:
 
                     Case JobTypeNr.Source2_ReadPlcValues
                         Dim NrOfSigDO As Integer
-                        Dim SigDOID, DO_tagvalues, SigDOValue As String
+                        Dim SigDOID, SigDOValue As String
                         Dim Ready_To_Read As Boolean
-                        NrOfSigDO = Result.Split(";")(0)
+                        NrOfSigDO = RequestItems.Split(";")(0)
                         ListWithResults = NrOfSigDO.ToString & ";"
                         For iItem = 0 To NrOfSigDO - 1
                             'iitem is nr of job/ has to be corresponding with client
-                            SigDOID = Result.Split(";")(iItem * 2 + 1)
+                            SigDOID = RequestItems.Split(";")(iItem * 2 + 1)
                             SigDOValue = "-1;"
                             Ready_To_Read = False
                             If Not IsNothing(DLL_TAG_LIST) Then
-                                If iType >= 0 And iType <= DLL_TAG_LIST.GetUpperBound(0) And CDbl(SigDOID) >= 1 And CDbl(SigDOID) <= DLL_TAG_LIST.GetUpperBound(1) Then SigDOValue = DLL_TAG_LIST(iType, CInt(SigDOID)).CurrentValue & ";"
+                                If DeviceRow >= 0 And DeviceRow <= DLL_TAG_LIST.GetUpperBound(0) And CDbl(SigDOID) >= 1 And CDbl(SigDOID) <= DLL_TAG_LIST.GetUpperBound(1) Then SigDOValue = DLL_TAG_LIST(DeviceRow, CInt(SigDOID)).CurrentValue & ";"
                                 Ready_To_Read = True
                             End If
                             If Not Ready_To_Read Then SigDOValue = "dll_not_registered;"
@@ -533,17 +531,17 @@ CloseThisServerJob:
                     Case JobTypeNr.Source3_WritePlcValues
                         'set
                         Dim value, item As String
-                        Dim NrOfSigAO As Integer = CInt(Result.Split(";")(0))
+                        Dim NrOfSigAO As Integer = CInt(RequestItems.Split(";")(0))
                         Dim Answer As String = ""
                         ListWithResults = NrOfSigAO.ToString & ";"
                         For iItem = 0 To NrOfSigAO - 1
                             Answer = "dll_set_not_found;"
-                            item = Result.Split(";")(iItem * 2 + 1)
-                            value = Result.Split(";")(iItem * 2 + 2)
+                            item = RequestItems.Split(";")(iItem * 2 + 1)
+                            value = RequestItems.Split(";")(iItem * 2 + 2)
                             Dim Ready_To_Write As Boolean = False
                             If Not IsNothing(DLL_TAG_LIST) Then
-                                If iType >= DLL_TAG_LIST.GetLowerBound(0) And iType <= DLL_TAG_LIST.GetUpperBound(0) And CDbl(item) >= DLL_TAG_LIST.GetLowerBound(1) And CDbl(item) <= DLL_TAG_LIST.GetUpperBound(1) Then
-                                    DLL_TAG_LIST(iType, CInt(item)).NewValue = value
+                                If DeviceRow >= DLL_TAG_LIST.GetLowerBound(0) And DeviceRow <= DLL_TAG_LIST.GetUpperBound(0) And CDbl(item) >= DLL_TAG_LIST.GetLowerBound(1) And CDbl(item) <= DLL_TAG_LIST.GetUpperBound(1) Then
+                                    DLL_TAG_LIST(DeviceRow, CInt(item)).NewValue = value
                                     Ready_To_Write = True
                                 End If
                             End If
@@ -569,9 +567,8 @@ CloseThisServerJob:
                         ItemListToDo = "1;0;"
                         'perform a read 
                         If Not IsNothing(DLL_TAG_LIST) Then
-                            If iType >= 0 And iType <= DLL_TAG_LIST.GetUpperBound(0) Then
-                                Dim NewTime As Date = Now
-                                Dim LastWrite As TimeSpan = NewTime.Subtract(DLL_TAG_LIST(iType, 3).LastUpdate)
+                            If DeviceRow >= 0 And DeviceRow <= DLL_TAG_LIST.GetUpperBound(0) Then
+                                Dim LastWrite As TimeSpan = Now.Subtract(DLL_TAG_LIST(DeviceRow, 3).LastUpdate)
                                 If LastWrite.TotalSeconds < 3 Then
                                     ItemListToDo = "1;1;"
                                 End If
@@ -584,8 +581,8 @@ CloseThisServerJob:
                         ItemListToDo = "1;0;"
                         Dim CurrentValue As String
                         If Not IsNothing(DLL_TAG_LIST) Then
-                            If iType >= 0 And iType <= DLL_TAG_LIST.GetUpperBound(0) Then
-                                CurrentValue = DLL_TAG_LIST(iType, 57).CurrentValue
+                            If DeviceRow >= 0 And DeviceRow <= DLL_TAG_LIST.GetUpperBound(0) Then
+                                CurrentValue = DLL_TAG_LIST(DeviceRow, 57).CurrentValue
                                 ItemListToDo = "1;" & CurrentValue & ";"
                             End If
                         End If
@@ -608,7 +605,6 @@ CloseThisServerJob:
             Dim PlcRcvBuffer() As Byte
             Dim NumberOfBytesRecv As Integer
             Dim TotalBytesRecvd As Integer
-            Dim h As String
             Dim Message As String
             Dim ReceivedAnswer As String
             Dim Logout As Boolean

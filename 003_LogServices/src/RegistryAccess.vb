@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Public Module RegistryAccess
     ''' <summary>
     ''' Key under HKEY_CURRENT_USER, and each roaster has its own subkey beneath it named Roaster1
-    ''' to RosterN.
+    ''' to RoasterN.
     ''' </summary>
     Public Const REGKEY_OPC_SETTINGS As String = "Software\\Meltavik Coffee Roasters\\PC Link V5"
 
@@ -62,7 +62,7 @@ Public Module RegistryAccess
     Public Sub SetDefaultRoaster(ByVal DI As RegistryKey)
 
         DI.SetValue("Description", "[Roaster description]", RegistryValueKind.String)
-        DI.SetValue("Connection type", tConnectionType.Ethernet_TCP_IP, RegistryValueKind.DWord)
+        DI.SetValue("Connection type", tConnectionType.Ethernet, RegistryValueKind.DWord)
         DI.SetValue("Comport", "COM3", RegistryValueKind.String)
         DI.SetValue("IP address", "192.168.2.180", RegistryValueKind.String)
         DI.SetValue("CPU type", tCpuType.S7_1200, RegistryValueKind.DWord)
@@ -76,9 +76,8 @@ Public Module RegistryAccess
     ''' </summary>
     Public Sub DeviceTableQuery(ByRef QueryText As String)
         Dim dname As String
-        Dim dnumber As String
         Dim dlocation As String
-        Dim dstart As Integer
+        Dim dnumber As Integer
         Dim NR As Integer
         Dim roasterModel As Integer
         Dim RK As RegistryKey
@@ -93,11 +92,11 @@ Public Module RegistryAccess
         RK = Nothing
 
 
-        If NrOfRoasters > 0 Then
-            For dstart = 1 To NR
+        If NR > 0 Then
+            For dnumber = 1 To NR
                 ' A missing RoasterN subkey is created and filled with defaults, so the reads
                 ' below always find values.
-                If OpenAndCreateIfNotExist(RK, "Software\\Meltavik Coffee Roasters\\PC Link V5\\Roaster" & dstart) Then  'Then if new subkey is created and true is returned
+                If OpenAndCreateIfNotExist(RK, REGKEY_OPC_SETTINGS & "\\Roaster" & dnumber) Then  'Then if new subkey is created and true is returned
                     SetDefaultRoaster(RK)
                 End If
                 dlocation = ""
@@ -108,15 +107,14 @@ Public Module RegistryAccess
                 ' gets no row.
                 Select Case CpuModel
                     Case tCpuType.Moeller_ME
-                        dlocation = "Coffee" & dstart.ToString & ".local"
+                        dlocation = "Coffee" & dnumber.ToString & ".local"
                     Case tCpuType.Moeller_NT
-                        dlocation = "Coffee" & dstart.ToString & ".net01"
+                        dlocation = "Coffee" & dnumber.ToString & ".net01"
                     Case tCpuType.S7_300, tCpuType.S7_1200
-                        dlocation = "Coffee" & dstart.ToString & ".simatic"
+                        dlocation = "Coffee" & dnumber.ToString & ".simatic"
                 End Select
 
                 dname = RK.GetValue("Description")
-                dnumber = dstart
 
 
                 roasterModel = RK.GetValue("Roaster model")
@@ -132,7 +130,7 @@ Public Module RegistryAccess
 
                 ' Closed on every pass because RK is reopened for the next roaster.
                 RK.Close()
-            Next dstart
+            Next dnumber
         End If
 
     End Sub
