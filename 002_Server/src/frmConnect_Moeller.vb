@@ -24,7 +24,7 @@ Public Class frmConnect_Moeller
         NrOfRoasters = RegistryAccess.NrOfRoasters
         If NrOfRoasters > 0 Then
             For i As Integer = 1 To NrOfRoasters
-                If RegistryAccess.OpenAndCreateIfNotExist(MyReg, "Software\\Meltavik Coffee Roasters\\PC Link V5\\Roaster" & i) = True Then
+                If RegistryAccess.OpenAndCreateIfNotExist(MyReg, RegistryAccess.REGKEY_OPC_SETTINGS & "\\Roaster" & i) = True Then
                     RegistryAccess.SetDefaultRoaster(MyReg)
                 End If
                 'aankoppeling bepalen

@@ -28,7 +28,7 @@ Public Class frmConnect_Simatic
             ' DeviceID - 1.
             For RoasterNr = 1 To NrOfRoasters
                 'check if the right key is there
-                If RegistryAccess.OpenAndCreateIfNotExist(reg_Roaster, "Software\\Meltavik Coffee Roasters\\PC Link V5\\Roaster" & RoasterNr) Then
+                If RegistryAccess.OpenAndCreateIfNotExist(reg_Roaster, RegistryAccess.REGKEY_OPC_SETTINGS & "\\Roaster" & RoasterNr) Then
                     'If we create a new fresh machine than set default values.
                     RegistryAccess.SetDefaultRoaster(reg_Roaster)
                 End If

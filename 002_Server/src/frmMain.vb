@@ -247,7 +247,7 @@ Public Class frmMain
         If Device_Loggers.Count > 0 Then
             For I As Integer = 0 To Device_Loggers.Count - 1
                 Dim Logger As usrDeviceLogger = Device_Loggers(I)
-                RegistryAccess.OpenAndCreateIfNotExist(RegistryKey, "Software\\Meltavik Coffee Roasters\\PC Link V5\\Roaster" & (I + 1))
+                RegistryAccess.OpenAndCreateIfNotExist(RegistryKey, RegistryAccess.REGKEY_OPC_SETTINGS & "\\Roaster" & (I + 1))
                 Logger.ConnectionType = RegistryKey.GetValue("Connection type")
                 Logger.CpuType = RegistryKey.GetValue("CPU type")
             Next
