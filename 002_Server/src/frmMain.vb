@@ -66,7 +66,7 @@ Public Class frmMain
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Read settings from registry
         TrendingInterval = CDbl(GetSetting(APPNAME, SETTING, LOGINTERVAL, "3")) * 1000
-        RealtimeServerPort = CInt(GetSetting(APPNAME, SETTING, REALTIME_SERVER_PORT, "9105"))
+        RealtimeServerPort = CInt(GetSetting(APPNAME, SETTING, REALTIME_SERVER_PORT, CStr(TRENDSERVER_PORT)))
         MaxLogfileSize = CSng(GetSetting(APPNAME, SETTING, MAX_LOGFILE_SIZE, "0"))
 
         dris_code.RandomSet(dris)
@@ -117,7 +117,7 @@ Public Class frmMain
                 frmConnect_Moeller1 = New frmConnect_Moeller
                 frmConnect_Simatic1 = New frmConnect_Simatic
             Catch ex As Exception
-                MsgBox("EasyCom error:" + vbCrLf + ex.Message.ToString)
+                MsgBox("EasyCom error:" + vbCrLf + ex.Message)
             End Try
 
             RealtimeServer = New clsRealtimeServer(MaxNrOfClients, RealtimeServerPort)
@@ -169,9 +169,7 @@ Public Class frmMain
                 DevicesCount_before = reader.GetInt32(0)
             End If
             reader.Close()
-            Dim tmp As String = ""
-            RegistryAccess.DeviceTableQuery(tmp)
-            DbCommand1.CommandText = tmp
+            RegistryAccess.DeviceTableQuery(DbCommand1.CommandText)
             DbCommand1.ExecuteNonQuery()
 
             DbCommand1.CommandText = "SELECT count(*) FROM devices"
