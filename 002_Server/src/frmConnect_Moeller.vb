@@ -12,7 +12,7 @@ Public Class frmConnect_Moeller
     Public RoasterModules As New ArrayList()
     Public Sub New()
         Dim MyReg As Microsoft.Win32.RegistryKey = Nothing
-        Dim NewEN71 As clsEasyCom
+        Dim NewRoasterModule As clsEasyCom
         Dim NewDevice As ListViewItem
         Dim NrOfRoasters As Integer
 
@@ -33,32 +33,32 @@ Public Class frmConnect_Moeller
                 ' RoasterModules(i) and ListView1.Items(i) aligned, which the refresh tick relies
                 ' on.
                 If CPU_Type = Common.tCpuType.Moeller_ME Or CPU_Type = Common.tCpuType.Moeller_NT Then
-                    NewEN71 = New clsEasyCom()
-                    NewEN71.IP_Address = MyReg.GetValue("IP address")
-                    Dim tmp As String = MyReg.GetValue("Comport").ToString()
+                    NewRoasterModule = New clsEasyCom()
+                    NewRoasterModule.IP_Address = MyReg.GetValue("IP address")
+                    Dim Comport As String = MyReg.GetValue("Comport").ToString()
                     ' The first three characters are dropped and the rest must convert to an
                     ' Integer. The list adds "COM" back for display.
-                    tmp = tmp.Remove(0, 3)
-                    NewEN71.Comport = tmp
-                    NewEN71.DeviceName = "Coffee" & i.ToString
+                    Comport = Comport.Remove(0, 3)
+                    NewRoasterModule.Comport = Comport
+                    NewRoasterModule.DeviceName = "Coffee" & i.ToString
                     ' DeviceID is the registry roaster number, not the list position, and it
                     ' selects the DLL_TAGS row as DeviceID - 1.
-                    NewEN71.DeviceID = i
-                    NewEN71.ConnectionType = MyReg.GetValue("Connection type")
-                    RoasterModules.Add(NewEN71)
+                    NewRoasterModule.DeviceID = i
+                    NewRoasterModule.ConnectionType = MyReg.GetValue("Connection type")
+                    RoasterModules.Add(NewRoasterModule)
                     'create new listview item
                     NewDevice = New ListViewItem
-                    NewDevice.Text = NewEN71.DeviceName
-                    Select Case NewEN71.ConnectionType
+                    NewDevice.Text = NewRoasterModule.DeviceName
+                    Select Case NewRoasterModule.ConnectionType
                         Case tConnectionType.Ethernet
-                            NewDevice.SubItems.Add(NewEN71.IP_Address)
+                            NewDevice.SubItems.Add(NewRoasterModule.IP_Address)
                             ' An invalid address only raises the global flag. The device is still
                             ' added.
-                            If Not GlobalsCommon.Verify_Ip_Address(NewEN71.IP_Address) Then
+                            If Not GlobalsCommon.Verify_Ip_Address(NewRoasterModule.IP_Address) Then
                                 GlobalsCommon.IncorrectSubnet = True
                             End If
                         Case tConnectionType.Serial
-                            NewDevice.SubItems.Add("COM" & NewEN71.Comport.ToString)
+                            NewDevice.SubItems.Add("COM" & NewRoasterModule.Comport.ToString)
                     End Select
                     NewDevice.SubItems.Add("n.a.")
                     ListView1.Items.Add(NewDevice)
@@ -114,7 +114,7 @@ Public Class frmConnect_Moeller
         Next
     End Function
 
-    Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles TimerRefresh.Tick
+    Private Sub TimerRefresh_Tick(sender As Object, e As EventArgs) Handles TimerRefresh.Tick
         Dim device As clsEasyCom
         If RoasterModules.Count > 0 Then
             For i As Integer = 0 To RoasterModules.Count - 1
@@ -227,7 +227,7 @@ Public Class frmConnect_Moeller
             Dim CurrentTemperature As Single
             Dim CurrentTime As DateTime
             Dim TimeOldest As Double
-            Dim Pressure As Double
+            Dim TemperatureRise As Double
             Dim Ror As Single
 
             'get current values
@@ -247,12 +247,12 @@ Public Class frmConnect_Moeller
                     ror_queue.Dequeue()
                 End While
                 'calculate Ror °C/min over the last 10 seconds
-                Pressure = NewRor.Temperature - ror_queue.Peek.Temperature
+                TemperatureRise = NewRor.Temperature - ror_queue.Peek.Temperature
                 TimeOldest = (NewRor.ticks - ror_queue.Peek.ticks) / 10000000.0 ' 1 sec = 10*E6 ticks
                 If TimeOldest > 0.0 Then
                     ' The rate is the rise per half minute. For example, a 2.0 rise over 10 s
                     ' gives 2.0 / 10 * 30 = 6.0. On the first sample TimeOldest is 0.
-                    Ror = (Pressure / TimeOldest * 30.0) '*60 (sec to minutes) /2 (ror * 1/2min)
+                    Ror = (TemperatureRise / TimeOldest * 30.0) '*60 (sec to minutes) /2 (ror * 1/2min)
                 Else
                     Ror = 0.0
                 End If
