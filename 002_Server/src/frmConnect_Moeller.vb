@@ -243,12 +243,12 @@ Public Class frmConnect_Moeller
                 'add current temperature to the queue
                 ror_queue.Enqueue(NewRor)
                 'remove oldest temperature
-                While ((NewRor.ticks - ror_queue.Peek.ticks) / 10000000) > 10
+                While ((NewRor.ticks - ror_queue.Peek.ticks) / TimeSpan.TicksPerSecond) > 10
                     ror_queue.Dequeue()
                 End While
                 'calculate Ror °C/min over the last 10 seconds
                 TemperatureRise = NewRor.Temperature - ror_queue.Peek.Temperature
-                TimeOldest = (NewRor.ticks - ror_queue.Peek.ticks) / 10000000.0 ' 1 sec = 10*E6 ticks
+                TimeOldest = (NewRor.ticks - ror_queue.Peek.ticks) / TimeSpan.TicksPerSecond
                 If TimeOldest > 0.0 Then
                     ' The rate is the rise per half minute. For example, a 2.0 rise over 10 s
                     ' gives 2.0 / 10 * 30 = 6.0. On the first sample TimeOldest is 0.
