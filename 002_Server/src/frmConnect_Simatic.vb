@@ -174,7 +174,7 @@ Public Class frmConnect_Simatic
     End Function
 
     'contains the simatic cycles that fills the static array in the mainform
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerRefresh.Tick
+    Private Sub TimerRefresh_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerRefresh.Tick
         'loop through each Roaster defined in the registry
         If Me.RoasterModules.Count > 0 Then
             For RoasterNr = 0 To Me.RoasterModules.Count - 1
@@ -293,7 +293,7 @@ Public Class frmConnect_Simatic
                 TimeAsDecimal = 10000 * Number
         End Select
 
-        Return "S5" & CStr(frmConnect_Simatic.UInteger_To_IEC_Time(TimeAsDecimal))
+        Return "S5" & frmConnect_Simatic.UInteger_To_IEC_Time(TimeAsDecimal)
 
     End Function
 
