@@ -436,8 +436,7 @@ Public Class frmConnect_Simatic
         Public Buffer(108) As Byte
 
         ''' <summary>
-        ''' The DB number 2 also appears as a literal in RefreshData and WriteByteToDb, and the
-        ''' three must stay equal.
+        ''' The data block that RefreshData reads and WriteIntToDb and WriteByteToDb write.
         ''' </summary>
         Public Const PLC_TARGET_DB_NR As Integer = 2
         Private MPIHandle As Integer
@@ -602,9 +601,9 @@ Public Class frmConnect_Simatic
 
                 'we just read all the data in one packet, because this method of communication with the PLC is fast
                 If CDbl(frmMain.DLL_TAGS(Me.DeviceID - 1, 57).CurrentValue) >= 550 Then
-                    Ret_Value = ComDrvS7_Declare_VB2008.MPI6_ReadByte(MPIHandle, 68, 0, Me.Buffer(0), NR_OF_BYTES_READ_STD + NR_OF_BYTES_EXTENDED, 2, ComDrvS7_Error)
+                    Ret_Value = ComDrvS7_Declare_VB2008.MPI6_ReadByte(MPIHandle, 68, 0, Me.Buffer(0), NR_OF_BYTES_READ_STD + NR_OF_BYTES_EXTENDED, PLC_TARGET_DB_NR, ComDrvS7_Error)
                 Else
-                    Ret_Value = ComDrvS7_Declare_VB2008.MPI6_ReadByte(MPIHandle, 68, 0, Me.Buffer(0), NR_OF_BYTES_READ_STD, 2, ComDrvS7_Error)
+                    Ret_Value = ComDrvS7_Declare_VB2008.MPI6_ReadByte(MPIHandle, 68, 0, Me.Buffer(0), NR_OF_BYTES_READ_STD, PLC_TARGET_DB_NR, ComDrvS7_Error)
                 End If
 
                 ' Any driver error marks the link down without closing it. The refresh tick then
@@ -767,7 +766,7 @@ Public Class frmConnect_Simatic
         End Sub
 
         Private Sub WriteByteToDb(ByVal DbOffset As Integer, ByVal NewValue As Integer)
-            Dim DbNr As Integer = 2
+            Dim DbNr As Integer = PLC_TARGET_DB_NR
             Dim WrittenBytes As UShort
             Dim DbTarget As Byte = 68
 
