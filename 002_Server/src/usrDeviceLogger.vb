@@ -16,7 +16,7 @@ Public Class usrDeviceLogger
    <CLSCompliant(False)> _
    Public ConnectionType As LogServices.Common.tConnectionType = LogServices.Common.tConnectionType.plc_ctDll
    <CLSCompliant(False)> _
-   Public CpuType As LogServices.Common.tCpuType = CType(1, LogServices.Common.tCpuType)
+   Public CpuType As LogServices.Common.tCpuType = LogServices.Common.tCpuType.Moeller_ME
 
     Private Device_Online As Boolean
     Private Device_Standby As Boolean
@@ -287,7 +287,7 @@ Public Class usrDeviceLogger
     '---------------------------------------------------------------------------------------
     Private Sub Timer_Slow_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer_Slow.Tick
 
-        Dim IsTrendingPaused As Boolean = False
+        Dim CommitRequired As Boolean = False
 
         '--------------------------------------------------------------------------------------------------
         '   Kommentar: Flackern vermeiden durch Batch-Update der Listview?
@@ -333,7 +333,7 @@ Public Class usrDeviceLogger
                     ' The value is narrowed to Single, so for example 1234567.89 is stored as
                     ' 1234568.
                     TrendPoint.Value = CSng(Trender.Actual)
-                    Me.DataLogger.LogData(TrendPoint, Me.TextBox1, IsTrendingPaused)
+                    Me.DataLogger.LogData(TrendPoint, Me.TextBox1, CommitRequired)
                 End If
             Next Trender
 
