@@ -3,7 +3,7 @@ Module SimulationCurve
 
         ' Maps Now.Second (0 to 59) onto 0 to 2π radians, so every waveform repeats once a minute.
         ' At second 30 this is about 3.19.
-        Dim seconds As Single = (Now.Second / 59) * 2 * 3.141592653589793
+        Dim seconds As Single = (Now.Second / 59) * 2 * Math.PI
 
         ' DeviceID is 1-based and each device has tags 0 to 85.
         For TagID As Int32 = 0 To 85
