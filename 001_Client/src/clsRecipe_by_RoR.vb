@@ -792,7 +792,7 @@ Public Class clsRecipe_by_RoR
                 FileClose(FN)
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Exclamation, "Error while saving Recipe")
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error while saving Recipe")
         End Try
     End Sub
 
@@ -904,7 +904,7 @@ Public Class clsRecipe_by_RoR
 
             FileClose(FN)
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Exclamation, "Error while loading Recipe")
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error while loading Recipe")
             FileClose(FN)
         End Try
     End Sub
@@ -1296,14 +1296,14 @@ Public Class clsRecipe_by_RoR
         If Not HideCursor And Not CurrentState = STATES.RECORDING Then
             BarHeight = 6
             xpos = CSng(R.X + ((R.Width * ElapsedPerc) * 0.01))
-            y = CSng(R.Y + R.Height + 20)
+            y = R.Y + R.Height + 20
 
-            g.FillRectangle(SlideColor, CSng(R.X), CSng(y), CSng(xpos - R.X), BarHeight)
-            g.FillRectangle(Brushes.LightGray, CSng(xpos), CSng(y), CSng(R.Width - xpos + R.X), BarHeight)
+            g.FillRectangle(SlideColor, R.X, y, xpos - R.X, BarHeight)
+            g.FillRectangle(Brushes.LightGray, xpos, y, R.Width - xpos + R.X, BarHeight)
 
             ' Bean images
-            g.DrawImage(My.Resources.Bean_10x11, CSng(xpos - 5), CSng(y - 5))
-            g.DrawString(TypicalTimeSpanString(ElapsedTime), LabelFont, Brushes.Black, CSng(xpos + 8), CSng(y - 5))
+            g.DrawImage(My.Resources.Bean_10x11, xpos - 5, y - 5)
+            g.DrawString(TypicalTimeSpanString(ElapsedTime), LabelFont, Brushes.Black, xpos + 8, y - 5)
         End If
 
         Pen1.Dispose()

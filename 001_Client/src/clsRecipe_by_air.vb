@@ -457,7 +457,7 @@ Public Class clsRecipe_by_air
                 RaiseEvent RecipeContentsChanged()
             End If
         Catch EX As Exception
-            MsgBox(EX.Message.ToString, vbExclamation, "Error while saving Recipe")
+            MsgBox(EX.Message, vbExclamation, "Error while saving Recipe")
         End Try
     End Sub
     Public Sub LoadRecipe(ByVal Filename As String)
@@ -495,7 +495,7 @@ Public Class clsRecipe_by_air
             ResetRecipe()
             FileClose(F)
         Catch EX As Exception
-            MsgBox(EX.Message.ToString, vbExclamation, "Error while loading Recipe")
+            MsgBox(EX.Message, vbExclamation, "Error while loading Recipe")
             FileClose(F)
         End Try
     End Sub
@@ -604,7 +604,7 @@ Public Class clsRecipe_by_air
                         Y1 = CSng(Me.Value_To_Y(value_t, R.Height, R.Y))
                         X2 = CSng(X1 + RL.Duration / Me.TotalTime * R.Width)
                         Y2 = Y1
-                        g.DrawLine(PenCurve, CSng(X1), CSng(Y1), CSng(X2), CSng(Y2))
+                        g.DrawLine(PenCurve, X1, Y1, X2, Y2)
                     Else
                         ' Each line after the first is drawn as a step: a vertical jump from
                         ' the previous level, then a horizontal run sized by its share of
@@ -613,10 +613,10 @@ Public Class clsRecipe_by_air
                         X1 = X2
                         Y1 = Y2
                         Y2 = CSng(Me.Value_To_Y(value_t, R.Height, R.Y))
-                        g.DrawLine(PenCurve, CSng(X1), CSng(Y1), CSng(X2), CSng(Y2))
+                        g.DrawLine(PenCurve, X1, Y1, X2, Y2)
                         X2 = CSng(X1 + RL.Duration / Me.TotalTime * R.Width)
                         Y1 = Y2
-                        g.DrawLine(PenCurve, CSng(X1), CSng(Y1), CSng(X2), CSng(Y2))
+                        g.DrawLine(PenCurve, X1, Y1, X2, Y2)
                     End If
                     ' Hit rectangles are refreshed only while the temperature curve is drawn.
                     ' They are 5 px tall and centred on the segment.

@@ -422,7 +422,7 @@ Public Class clsRecipe_by_bean
                 ResetRecipe()
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Exclamation, "Error while saving Recipe")
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error while saving Recipe")
         End Try
     End Sub
     Public Sub LoadRecipe(ByVal Filename As String)
@@ -465,7 +465,7 @@ Public Class clsRecipe_by_bean
             ResetRecipe()
             FileClose(FNum)
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Exclamation, "Error while loading Recipe")
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error while loading Recipe")
             FileClose(FNum)
         End Try
 

@@ -147,13 +147,13 @@ Public Class usrNumUpDn_Touch
             Value2Display = mCurrentValue.ToString("F" + mDecimalPlaces.ToString)
         End If
         szValue = e.Graphics.MeasureString(Value2Display, MyFontValue)
-        szUnits = e.Graphics.MeasureString(mEngUnits.ToString, MyFontUnits)
+        szUnits = e.Graphics.MeasureString(mEngUnits, MyFontUnits)
 
         ' Despite the name, this is the vertical offset that centres the value text. For example,
         ' a 26-pixel box with 20-pixel text gives (26 - 20 - 2) / 2 = 2.
         xPos = (PictureBox1.Height - szValue.Height - 2) / 2
 
-        e.Graphics.DrawString(Value2Display.ToString, MyFontValue, Brushes.Black, 0, xPos)
+        e.Graphics.DrawString(Value2Display, MyFontValue, Brushes.Black, 0, xPos)
 
         If mEngUnits.Length > 0 Then
             e.Graphics.DrawString(mEngUnits, MyFontUnits, Brushes.Black, PictureBox1.Width - szUnits.Width - Y_MARGIN, PictureBox1.Height - szUnits.Height - 8)
