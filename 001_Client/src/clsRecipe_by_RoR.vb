@@ -920,8 +920,8 @@ Public Class clsRecipe_by_RoR
         '
         Dim tsP As TimeSpan = New TimeSpan(0, 0, Math.Abs(TotalSeconds))
         Dim THours As Integer = tsP.Hours
-        Dim TMinutes As Integer = (New TimeSpan(0, 0, Math.Abs(TotalSeconds))).Minutes
-        Dim TSeconds As Integer = (New TimeSpan(0, 0, Math.Abs(TotalSeconds))).Seconds
+        Dim TMinutes As Integer = tsP.Minutes
+        Dim TSeconds As Integer = tsP.Seconds
 
         If TotalSeconds < 0 Then
             TypicalTimeSpanString = "-"

@@ -171,7 +171,6 @@ Public Class clsRecipe_by_bean
             ' hour or more counts on in minutes, so 4200 s shows as "70:00".
             Tix = New TimeSpan(0, 0, CInt(Tick * (X_axis_Max / (X_NrOfTicks - 1))))
             RetMin = CInt(Math.Floor(Tix.TotalMinutes))
-            Tix = New TimeSpan(0, 0, CInt(Tick * (X_axis_Max / (X_NrOfTicks - 1))))
             RetSec = Tix.Seconds
             strTime = CStr(RetMin) & ":" & RetSec.ToString("d02")
             sf.FormatFlags = StringFormatFlags.LineLimit

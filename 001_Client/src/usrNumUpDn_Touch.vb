@@ -141,8 +141,7 @@ Public Class usrNumUpDn_Touch
         If mEngUnits.Contains("°F") Then
             ' The stored value is converted only for display, so the buttons step the stored value
             ' by 1, not the shown Fahrenheit value.
-            Dim tempValue As Single = GlobalsCommon.C_to_F(mCurrentValue)
-            Value2Display = tempValue.ToString("F" + mDecimalPlaces.ToString)
+            Value2Display = GlobalsCommon.C_to_F(mCurrentValue).ToString("F" + mDecimalPlaces.ToString)
         Else
             Value2Display = mCurrentValue.ToString("F" + mDecimalPlaces.ToString)
         End If
