@@ -505,20 +505,20 @@ Public Class clsRecipe_by_RoR
         ' Sets a recipe action
         '
         Static RoasterCommand_Prev As Single = 0
-        Dim ROI As GlobalsCommon.tRoasterCommands
+        Dim Command As GlobalsCommon.tRoasterCommands
         Dim RA As clsRecipeAction
 
         ' RoasterCommand_Prev is a Static local, so it keeps its value per instance across
         ' recordings. A first command equal to the last one seen before is therefore not recorded.
         If Not RoasterCommand = RoasterCommand_Prev Then
-            ROI = RoasterCommand
-            Select Case ROI
+            Command = RoasterCommand
+            Select Case Command
                 Case 1 To 10
                     '
                     ' Recipe action
                     '
                     RA = New clsRecipeAction
-                    RA.ActionType = ROI
+                    RA.ActionType = Command
                     RA.ActionDuration = 0
                     RA.TriggerType = clsRecipeAction.tTRIGGERTYPE.Time
                     RA.TriggerParameter = ElapsedTime
@@ -1034,7 +1034,7 @@ Public Class clsRecipe_by_RoR
             X = ClientAreaR.X + 15
             Y = ClientAreaR.Y + 5
             For i As Integer = 0 To Noflines - 1
-                Dim addOn = BackgroundText.Split(Chr(13))(i).Trim()
+                Dim LineText = BackgroundText.Split(Chr(13))(i).Trim()
                 Dim textBrush As SolidBrush
                 Select Case i
                     Case 0
@@ -1044,7 +1044,7 @@ Public Class clsRecipe_by_RoR
                     Case Else
                         textBrush = New SolidBrush(Color.Black)
                 End Select
-                g.DrawString(addOn, TrendBackgroundTextFont, textBrush, X, Y)
+                g.DrawString(LineText, TrendBackgroundTextFont, textBrush, X, Y)
                 textBrush.Dispose()
                 Y = Y + 25
             Next
@@ -1130,16 +1130,16 @@ Public Class clsRecipe_by_RoR
         '
         ' Draw the 7 recipe lines (if present)
         '
-        Dim xSpacing As Single = RLArray.Count
+        Dim NrOfSamples As Single = RLArray.Count
         ' With no lines nothing is drawn, not even buzzers or the progress bar. Past here
         ' TotalTime is at least 1.
-        If xSpacing < 1 Then
+        If NrOfSamples < 1 Then
             Exit Sub
         End If
 
 
         For LineNr As Integer = 1 To 7
-            Dim Ypos As Integer = 0
+            Dim SampleNr As Integer = 0
             Dim y_Value As Single
             Dim y_Slope As Single = 1
 
@@ -1213,10 +1213,10 @@ Public Class clsRecipe_by_RoR
                 If LineNr = 7 And Pen_RoRSetp_Selected Then Pen1.Width += 2
 
                 If DrawProperty Then
-                    If Ypos = 0 Then
+                    If SampleNr = 0 Then
                         x = R.X
                         y = CSng(Value_To_Y(y_Value * y_Slope, R.Height, R.Y))
-                        x1 = CSng(x + (1.0 / xSpacing * R.Width))
+                        x1 = CSng(x + (1.0 / NrOfSamples * R.Width))
                         y1 = y                                                                ' maak y1 even groot als y
                         g.DrawLine(Pen1, x, y, x1, y1)
                     Else
@@ -1224,7 +1224,7 @@ Public Class clsRecipe_by_RoR
                         y = y1
                         y1 = CSng(Value_To_Y(y_Value * y_Slope, R.Height, R.Y))
                         g.DrawLine(Pen1, x, y, x1, y1)
-                        x1 = CSng(x + (1.0 / xSpacing * R.Width))
+                        x1 = CSng(x + (1.0 / NrOfSamples * R.Width))
                         y = y1
                         g.DrawLine(Pen1, x, y, x1, y1)
                     End If
@@ -1239,7 +1239,7 @@ Public Class clsRecipe_by_RoR
                     RL.ImagePosition.Height = ImageDim
                 End If
 
-                Ypos += 1
+                SampleNr += 1
             Next ' foreach recipeline
         Next ' for LineNr
 

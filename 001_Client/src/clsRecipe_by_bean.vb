@@ -343,8 +343,8 @@ Public Class clsRecipe_by_bean
         Return RetCheck
     End Function
     Public Sub TmrTick()
-        Static LastState As Integer = -1
-        Static State As Integer
+        Static LastSetpoint As Integer = -1
+        Static Setpoint As Integer
 
         ' #1/1/1980# is the "not playing" marker set by ResetRecipe; PLAY replaces it with the
         ' real start time.
@@ -354,7 +354,7 @@ Public Class clsRecipe_by_bean
             '-- Check if recipe has reached 100% --
             If Progress < 1.0 Then
                 '-- Perform interpolation --
-                State = CInt(InterpolateSetpoint(Progress)) '<--- This can change
+                Setpoint = CInt(InterpolateSetpoint(Progress)) '<--- This can change
 
                 '-- Check if buzzer alarm is needed --
                 If CheckBuzzerAttribute(Progress) Then
@@ -368,16 +368,16 @@ Public Class clsRecipe_by_bean
         Else
             If CurvePoints.Count > 0 Then
                 ' While stopped, the setpoint is the first point's temperature.
-                State = CInt(CType(CurvePoints(0), CurvePoint).Temperature)
+                Setpoint = CInt(CType(CurvePoints(0), CurvePoint).Temperature)
             End If
         End If
 
-        ' TemperatureChange fires only when the whole-degree setpoint changes. LastState starts at
+        ' TemperatureChange fires only when the whole-degree setpoint changes. LastSetpoint starts at
         ' -1, so a first setpoint of -1 raises nothing.
-        If State <> LastState Then
-            RaiseEvent TemperatureChange(State)
+        If Setpoint <> LastSetpoint Then
+            RaiseEvent TemperatureChange(Setpoint)
         End If
-        LastState = State
+        LastSetpoint = Setpoint
 
 
     End Sub

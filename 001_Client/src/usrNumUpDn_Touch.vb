@@ -13,7 +13,7 @@ Public Class usrNumUpDn_Touch
     Private MyFontValue As New Font("Microsoft Sans Serif", 12, FontStyle.Regular, GraphicsUnit.Point)
     Private MyFontUnits As New Font("Microsoft Sans Serif", 8, FontStyle.Regular, GraphicsUnit.Point)
     Private PopUp As frmNumKey
-    Const Y_MARGIN As Single = 4
+    Const X_MARGIN As Single = 4
 
     Public Property Value() As Single
         Get
@@ -134,7 +134,7 @@ Public Class usrNumUpDn_Touch
     Private Sub PictureBox1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBox1.Paint
         e.Graphics.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
         e.Graphics.PageUnit = GraphicsUnit.Pixel
-        Dim xPos As Single
+        Dim yPos As Single
         Dim szValue As SizeF
         Dim szUnits As SizeF
         Dim Value2Display As String
@@ -148,14 +148,14 @@ Public Class usrNumUpDn_Touch
         szValue = e.Graphics.MeasureString(Value2Display, MyFontValue)
         szUnits = e.Graphics.MeasureString(mEngUnits, MyFontUnits)
 
-        ' Despite the name, this is the vertical offset that centres the value text. For example,
+        ' This is the vertical offset that centres the value text. For example,
         ' a 26-pixel box with 20-pixel text gives (26 - 20 - 2) / 2 = 2.
-        xPos = (PictureBox1.Height - szValue.Height - 2) / 2
+        yPos = (PictureBox1.Height - szValue.Height - 2) / 2
 
-        e.Graphics.DrawString(Value2Display, MyFontValue, Brushes.Black, 0, xPos)
+        e.Graphics.DrawString(Value2Display, MyFontValue, Brushes.Black, 0, yPos)
 
         If mEngUnits.Length > 0 Then
-            e.Graphics.DrawString(mEngUnits, MyFontUnits, Brushes.Black, PictureBox1.Width - szUnits.Width - Y_MARGIN, PictureBox1.Height - szUnits.Height - 8)
+            e.Graphics.DrawString(mEngUnits, MyFontUnits, Brushes.Black, PictureBox1.Width - szUnits.Width - X_MARGIN, PictureBox1.Height - szUnits.Height - 8)
         End If
 
     End Sub
