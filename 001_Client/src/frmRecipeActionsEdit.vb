@@ -144,7 +144,7 @@ Public Class frmRecipeActionsEdit
 
             Case tRoasterCommands.Override_Setpoint_Drumspeed
                 Me.Groupbox1.Text = "New drumspeed setpoint"
-                SetActionParameter_Limits(35, 75, "Hz")
+                SetActionParameter_Limits(usrRoasterSettings.DRUM_MIN, usrRoasterSettings.DRUM_MAX, "Hz")
 
 
             Case tRoasterCommands.Override_Setpoint_ExhaustFan
