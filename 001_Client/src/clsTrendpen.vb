@@ -323,16 +323,16 @@ Public Class clsTrendPen
         Dim signallinepen As New Pen(PenColor, PenThickness)
         Dim commenttextpen As New Pen(PenColor, PenThickness)
         signallinepen.DashStyle = PenDashStyle
-        Dim iofApreviousItemX As Double
-        Dim iofApreviousItemY As Double
-        Dim iofApreviousY As Integer
+        Dim PrevX As Double
+        Dim PrevY As Double
+        Dim DrawnSegments As Integer
         Dim StrngRct As RectangleF
-        Dim iofApreviousLastY As Integer
-        Dim iofApreviousMaxY As Integer
-        Dim iofApreviousSkipped As Integer
-        Dim iofApreviousCount As Integer
-        Dim iGuiLastEventTextCmtRct As RectangleF
-        Dim iGuiShowingTooManyTrendEvents As Boolean
+        Dim DrawnMinY As Integer
+        Dim DrawnMaxY As Integer
+        Dim SkippedSegments As Integer
+        Dim PointCount As Integer
+        Dim LastEventTextRct As RectangleF
+        Dim MoreMarkerShown As Boolean
 
         Dim Prev_TrendPoint_TS As New DateTime(624511296000000000)
 
@@ -363,32 +363,32 @@ Public Class clsTrendPen
                 If Prev_TrendPoint_TS <> New DateTime(624511296000000000) Then
                     ' A gap of more than 8 seconds between points starts a new segment, so the
                     ' line is broken instead of bridging the gap.
-                    If CType(ptrndt.Timestamp.Subtract(Prev_TrendPoint_TS), TimeSpan).TotalSeconds > 8 Then
+                    If ptrndt.Timestamp.Subtract(Prev_TrendPoint_TS).TotalSeconds > 8 Then
                         NextEvent = True
                     End If
                 End If
-                If (iofApreviousCount = 0) Or (NextEvent = True) Then
-                    iofApreviousItemX = TimeStamp_To_X(ptrndt.Timestamp, R.Width, R.X)
-                    iofApreviousItemY = Value_To_Y(ptrndt.Value * Y_Gain, R.Height, R.Y)
+                If (PointCount = 0) Or (NextEvent = True) Then
+                    PrevX = TimeStamp_To_X(ptrndt.Timestamp, R.Width, R.X)
+                    PrevY = Value_To_Y(ptrndt.Value * Y_Gain, R.Height, R.Y)
                 Else
-                    Dim ipresentX As Double = TimeStamp_To_X(ptrndt.Timestamp, R.Width, R.X)
-                    Dim ipresentY As Double = Value_To_Y(ptrndt.Value * Y_Gain, R.Height, R.Y)
+                    Dim CurX As Double = TimeStamp_To_X(ptrndt.Timestamp, R.Width, R.X)
+                    Dim CurY As Double = Value_To_Y(ptrndt.Value * Y_Gain, R.Height, R.Y)
                     ' Drops a segment that stays in the same pixel column and inside the
                     ' vertical span already drawn there. The previous point is not advanced,
                     ' so the next drawn segment starts from the last drawn point.
-                    If (CInt(ipresentX) = CInt(iofApreviousItemX)) And (CInt(Math.Min(iofApreviousItemY, ipresentY)) >= iofApreviousLastY) And (CInt(Math.Max(iofApreviousItemY, ipresentY)) <= iofApreviousMaxY) Then
+                    If (CInt(CurX) = CInt(PrevX)) And (CInt(Math.Min(PrevY, CurY)) >= DrawnMinY) And (CInt(Math.Max(PrevY, CurY)) <= DrawnMaxY) Then
                         'Skip to avoid vertical lines.
-                        iofApreviousSkipped += 1
+                        SkippedSegments += 1
                     Else
-                        g.DrawLine(signallinepen, CType(iofApreviousItemX, Single), CType(iofApreviousItemY, Single), CType(ipresentX, Single), CType(ipresentY, Single))
-                        iofApreviousLastY = CInt(Math.Min(iofApreviousItemY, ipresentY))
-                        iofApreviousMaxY = CInt(Math.Max(iofApreviousItemY, ipresentY))
-                        iofApreviousItemX = ipresentX
-                        iofApreviousItemY = ipresentY
-                        iofApreviousY += 1
+                        g.DrawLine(signallinepen, CType(PrevX, Single), CType(PrevY, Single), CType(CurX, Single), CType(CurY, Single))
+                        DrawnMinY = CInt(Math.Min(PrevY, CurY))
+                        DrawnMaxY = CInt(Math.Max(PrevY, CurY))
+                        PrevX = CurX
+                        PrevY = CurY
+                        DrawnSegments += 1
                     End If
                 End If
-                iofApreviousCount += 1
+                PointCount += 1
                 Prev_TrendPoint_TS = ptrndt.Timestamp
             Next
         End If
@@ -416,25 +416,25 @@ Public Class clsTrendPen
                         ' Full text is drawn only where it does not overlap the last drawn
                         ' text. Overlapping events get a single "more" marker until a
                         ' non-overlapping text resets the flag.
-                        If Not StrngRct.IntersectsWith(iGuiLastEventTextCmtRct) Then
+                        If Not StrngRct.IntersectsWith(LastEventTextRct) Then
                             'Show the icon but no more than one timestamp text in the same area.
                             NewSingleLineOfText = Ev.Timestamp.ToString("T") & vbNewLine & "Seq:" & Ev.SEQ & vbNewLine & "Id:" & Ev.ID & " (" & Ev.Description & ")" & vbNewLine & "Status: " & Ev.SignalLevel
                             g.DrawString(NewSingleLineOfText, CommentFont, CommentBrush, StrngRct, EvMemo)
-                            iGuiLastEventTextCmtRct = StrngRct
-                            iGuiShowingTooManyTrendEvents = False
+                            LastEventTextRct = StrngRct
+                            MoreMarkerShown = False
                         Else
-                            If (iGuiShowingTooManyTrendEvents = False) Then
+                            If (MoreMarkerShown = False) Then
                                 ' The leading newlines put the marker below the four lines of
                                 ' event text.
                                 NewSingleLineOfText = vbNewLine & vbNewLine & vbNewLine & vbNewLine & vbNewLine & My.Resources.Strings.STR_MORE_dotdot
                                 g.DrawString(NewSingleLineOfText, CommentFont, CommentBrush, StrngRct, EvMemo)
-                                iGuiShowingTooManyTrendEvents = True
+                                MoreMarkerShown = True
                             End If
                         End If
                     End If
                 Else
                     If pShowEventsAsImage = True Then
-                        g.DrawImage(EvImg, CType(StrngRct.X, Single), CType(StrngRct.Y, Single), CType(EvImg.Width, Single), CType(EvImg.Height, Single))
+                        g.DrawImage(EvImg, StrngRct.X, StrngRct.Y, CType(EvImg.Width, Single), CType(EvImg.Height, Single))
                         g.DrawString(Ev.Parameter, CommentFont, CommentBrush, StrngRct.X + 2, StrngRct.Y + EvImg.Height)
 
                         Dim pen_x1 As Integer = CInt(StrngRct.X)
@@ -458,8 +458,8 @@ Public Class clsTrendPen
     ''' Sets the time window, reconnects if needed and reads or appends data for it.
     ''' </summary>
     Public Sub DataRefresh(Optional ByVal iStart As Date = Nothing, Optional ByVal iEnd As Date = Nothing, Optional ByVal ForceReRead As Boolean = False)
-        Dim iofASortableTimeStart As New LogServices.clsSortableTime(#1/1/1980#, "")
-        Dim iofASortableTimeEnd As New LogServices.clsSortableTime(#1/1/1980#, "")
+        Dim QueryStart As New LogServices.clsSortableTime(#1/1/1980#, "")
+        Dim QueryEnd As New LogServices.clsSortableTime(#1/1/1980#, "")
 
         'Check if not connected, then try to reconnect (max once every 5 seconds).
         If Not (DbCommand1.Connection.State = ConnectionState.Open) Then
@@ -508,7 +508,7 @@ Public Class clsTrendPen
             'Do nothing
         End If
 
-        iofASortableTimeEnd.DT = TimeRange_End
+        QueryEnd.DT = TimeRange_End
         ' Appends instead of rereading only when the list has data, the mode is RealTime or
         ' Recipe_Rec_or_Play, the window start has not moved before BufferStart, both buffer
         ' bounds are set and no reread is forced. In that case the query starts after
@@ -516,12 +516,12 @@ Public Class clsTrendPen
         If (arrDataPoints.Count > 0) And ((Data_Timingmodus = tTimingModus.RealTime) Or (Data_Timingmodus = tTimingModus.Recipe_Rec_or_Play)) _
                 And (TimeRange_Start >= BufferStart) And (Not (BufferStart = Nothing)) And (Not (BufferEnd = Nothing)) _
                 And (ForceReRead = False) Then
-            iofASortableTimeStart.DT = BufferEnd
+            QueryStart.DT = BufferEnd
         Else
             ' A new list is created rather than cleared, so a reference obtained earlier from
             ' DataArray keeps the old points.
             arrDataPoints = New ArrayList
-            iofASortableTimeStart.DT = TimeRange_Start
+            QueryStart.DT = TimeRange_Start
         End If
 
         ' Only historical reads show the wait cursor. It is reset at the end of this method.
@@ -534,7 +534,7 @@ Public Class clsTrendPen
             'Event pens
             DbCommand1.CommandText = "SELECT t1.event_id,t1.event_param,t1.event_timestamp,t1.signal_level,t2.event_desc,t1.event_seq,t1.device_id " _
                                      & "FROM eventlog AS t1, eventdef AS t2 WHERE t1.event_id = t2.event_id " _
-                                     & "AND t1.device_id = " & Data_Device_ID.ToString & " AND t1.event_timestamp > " & iofASortableTimeStart.ToString & " AND t1.event_timestamp <= " & iofASortableTimeEnd.ToString _
+                                     & "AND t1.device_id = " & Data_Device_ID.ToString & " AND t1.event_timestamp > " & QueryStart.ToString & " AND t1.event_timestamp <= " & QueryEnd.ToString _
                                      & " ORDER BY t1.event_timestamp"
             Try
                 DbReader1 = DbCommand1.ExecuteReader
@@ -544,15 +544,15 @@ Public Class clsTrendPen
                 Exit Sub
             End Try
             While DbReader1.Read
-                Dim anClientEvent As New clsTrendEvent
-                anClientEvent.ID = DbReader1.GetInt32(0)
-                If DbReader1.IsDBNull(1) = False Then anClientEvent.Parameter = DbReader1.GetString(1)
-                anClientEvent.Timestamp = New LogServices.clsSortableTime(#1/1/1980#, CStr(DbReader1.GetInt64(2))).DT
+                Dim NewEvent As New clsTrendEvent
+                NewEvent.ID = DbReader1.GetInt32(0)
+                If DbReader1.IsDBNull(1) = False Then NewEvent.Parameter = DbReader1.GetString(1)
+                NewEvent.Timestamp = New LogServices.clsSortableTime(#1/1/1980#, CStr(DbReader1.GetInt64(2))).DT
                 ' Any nonzero signal level becomes True.
-                anClientEvent.SignalLevel = CBool(DbReader1.GetInt32(3))
-                anClientEvent.Description = DbReader1.GetString(4)
-                anClientEvent.SEQ = DbReader1.GetInt32(5)
-                arrDataPoints.Add(anClientEvent)
+                NewEvent.SignalLevel = CBool(DbReader1.GetInt32(3))
+                NewEvent.Description = DbReader1.GetString(4)
+                NewEvent.SEQ = DbReader1.GetInt32(5)
+                arrDataPoints.Add(NewEvent)
             End While
             DbReader1.Close()
 
@@ -571,10 +571,9 @@ Public Class clsTrendPen
         Else
             'Trend pens
             If UseSingleQueryAlgorithm Then
-                Dim ReadRowsOutsideRange As Boolean = False
-                Dim iRows_With_TrendDataPoints As ArrayList = MyDataSet.AquireData(Data_Pen_ID, Data_Device_ID, iofASortableTimeStart, iofASortableTimeEnd, ReadRowsOutsideRange)
-                If iRows_With_TrendDataPoints.Count > 0 Then
-                    For Each Tp As clsTrendPoint In iRows_With_TrendDataPoints
+                Dim PenPoints As ArrayList = MyDataSet.AquireData(Data_Pen_ID, Data_Device_ID, QueryStart, QueryEnd)
+                If PenPoints.Count > 0 Then
+                    For Each Tp As clsTrendPoint In PenPoints
                         ' Values are stored already scaled by Eng_Ratio on both read paths.
                         ' Y_Gain is applied only when painting.
                         Tp.Value = Tp.Value * Eng_Ratio
@@ -585,8 +584,8 @@ Public Class clsTrendPen
                 DbCommand1.CommandText = "SELECT time,ID,value FROM trenddata WHERE " _
                                          & "ID= " & Data_Pen_ID.ToString _
                                          & " AND DEVICE_ID= " & Data_Device_ID.ToString _
-                                         & " AND time > " & iofASortableTimeStart.ToString _
-                                         & " AND time <= " & iofASortableTimeEnd.ToString _
+                                         & " AND time > " & QueryStart.ToString _
+                                         & " AND time <= " & QueryEnd.ToString _
                                          & " ORDER BY time"
                 Try
                     DbReader1 = DbCommand1.ExecuteReader
@@ -596,11 +595,11 @@ Public Class clsTrendPen
                     Exit Sub
                 End Try
                 While DbReader1.Read
-                    Dim anClientPoint As New clsTrendPoint
-                    anClientPoint.Timestamp = New LogServices.clsSortableTime(#1/1/1980#, DbReader1.GetString(0)).DT
-                    anClientPoint.ID = CInt(DbReader1.GetString(1))
-                    anClientPoint.Value = DbReader1.GetFloat(2) * Eng_Ratio
-                    arrDataPoints.Add(anClientPoint)
+                    Dim NewPoint As New clsTrendPoint
+                    NewPoint.Timestamp = New LogServices.clsSortableTime(#1/1/1980#, DbReader1.GetString(0)).DT
+                    NewPoint.ID = CInt(DbReader1.GetString(1))
+                    NewPoint.Value = DbReader1.GetFloat(2) * Eng_Ratio
+                    arrDataPoints.Add(NewPoint)
                 End While
                 DbReader1.Close()
             End If
