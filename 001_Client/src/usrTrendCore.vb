@@ -402,16 +402,11 @@ Public Class usrTrendCore
 
   Dim g As Graphics = Graphics.FromImage(PB1.BackgroundImage)
 
-  Dim Shade As Int32
-
   Dim s As New SolidBrush(CurrentTrendBackgroundColor)
 
 
   'Fill the background
   g.FillRectangle(s, PB1.ClientRectangle)
-
-  Shade = -5
-  Dim c As Color = Color.FromArgb(CurrentTrendBackgroundColor.R + Shade, CurrentTrendBackgroundColor.G + Shade, CurrentTrendBackgroundColor.B + Shade)
 
   'Draw the X and Y axis
   DrawStaticAxis(g, ClientArea)
@@ -444,7 +439,7 @@ Public Class usrTrendCore
    Dim start_y As Single
    Dim start_x As Single
    Dim value As Single
-   Dim BihText As String
+   Dim LabelText As String
 
    For i As Int32 = 0 To Y_NrOfTicks - 1
     ' Y_NrOfTicks must be at least 2, since spacing divides by Y_NrOfTicks - 1. Tick 0 is at the
@@ -460,10 +455,10 @@ Public Class usrTrendCore
 
     value = (i * ((p.Value_Max - p.Value_Min) / (Y_NrOfTicks - 1)) + p.Value_Min)
 
-    BihText = GlobalsCommon.Value_C_or_F(value, False, False)
+    LabelText = GlobalsCommon.Value_C_or_F(value, False, False)
 
     StringFormat.FormatFlags = StringFormatFlags.LineLimit Or StringFormatFlags.NoClip
-    g.DrawString(BihText, LabelFont, LabelBrush, TextRect, StringFormat)
+    g.DrawString(LabelText, LabelFont, LabelBrush, TextRect, StringFormat)
    Next 'i
 
    'Volgende zijde:   X-as (kanten) -Achse oben
@@ -563,10 +558,10 @@ Public Class usrTrendCore
       TextRect.X = start_x - 5
       TextRect.Y = start_y + 10
 
-      Dim BihText As String = i.ToString
+      Dim LabelText As String = i.ToString
 
       StringFormat.FormatFlags = StringFormatFlags.LineLimit
-      g.DrawString(BihText, LabelFont, LabelBrush, TextRect, StringFormat)
+      g.DrawString(LabelText, LabelFont, LabelBrush, TextRect, StringFormat)
       start_x = start_x + s_x
       i += 1
      Loop

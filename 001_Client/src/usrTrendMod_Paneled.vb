@@ -796,7 +796,6 @@ Public Class usrTrendMod_Paneled
     Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
 
         Dim ClientArea As New RectangleF
-        Dim Tmp As PointF
 
         Try
 
