@@ -438,7 +438,7 @@ Public Class ClientPanelTests
             Read.JobResults = "180 -999 54 0 0 0 0 0 0 105 105 0 1 0 250 30 0 100 20 10 -999".Split(" "c)
             Read.IsDone = True
             P.Device_is_Online = True
-            ServerHarness.CallPrivate(P, "QuickRefresh_Tick", Nothing, EventArgs.Empty)
+            ServerHarness.CallPrivate(P, "SettingsRefresh_Tick", Nothing, EventArgs.Empty)
             Assert.Equal({"212°F", "68°F", "18.0", "356°F"}, {P.LB_AirAct.Text, P.LB_BeanAct.Text, P.LB_RoRAct.Text, P.LB_Temp_Setp.Text})
 
             ServerHarness.CallPrivate(UpDn.PictureBox1, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))

@@ -29,10 +29,10 @@ Public Class usrProcessLayout
 
     End Sub
 
-    Private Function LayoutLabelsFromID() As String
+    Private Function LayoutFileName() As String
 
-        LayoutLabelsFromID = ImagesPath & "\\"
-        LayoutLabelsFromID &= "Oven.lay"
+        LayoutFileName = ImagesPath & "\\"
+        LayoutFileName &= "Oven.lay"
 
     End Function
 
@@ -68,7 +68,7 @@ Public Class usrProcessLayout
 
             colTempLabels.Clear()
 
-            FileOpen(F, LayoutLabelsFromID & ".txt", OpenMode.Input, OpenAccess.Read)
+            FileOpen(F, LayoutFileName & ".txt", OpenMode.Input, OpenAccess.Read)
 
             Do While Not EOF(F)
 
@@ -111,7 +111,7 @@ Public Class usrProcessLayout
         Dim F As Integer
 
         F = FreeFile()
-        FileOpen(F, LayoutLabelsFromID & ".txt", OpenMode.Output, OpenAccess.Write)
+        FileOpen(F, LayoutFileName & ".txt", OpenMode.Output, OpenAccess.Write)
 
         For Each TempLabelDef As clsTempIndicator In colTempLabels
 
@@ -128,7 +128,7 @@ Public Class usrProcessLayout
 
     End Sub
 
-    Private Sub usrZoneSelect_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub usrProcessLayout_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
 
         'Resize verhoudingsgewijs
         PictureBox1.Left = 0

@@ -157,7 +157,7 @@ Public Class usrRoasterSettings
             Return Me.Parent.Parent.Parent.Parent.Parent.Parent.Parent
         End Get
     End Property
-    Private Sub QuickRefresh_Tick(sender As System.Object, e As System.EventArgs) Handles SettingsRefresh.Tick
+    Private Sub SettingsRefresh_Tick(sender As System.Object, e As System.EventArgs) Handles SettingsRefresh.Tick
         ' The timer is paused during the tick so the next one counts from the end of this work.
         ' Its interval is the Timer default of 100 ms.
         SettingsRefresh.Enabled = False

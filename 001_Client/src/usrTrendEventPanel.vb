@@ -9,7 +9,7 @@ Public Class usrTrendEventPanel
 
 #Region "Form Events (Event Viewer)"
 
-    Private Sub usrEventview_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub usrTrendEventPanel_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         Dim wid As Integer = Me.Width
 
         ListView1.Columns(0).Width = 0
